@@ -25,7 +25,7 @@ Partial Module allgemein
             Dim x As Integer
 
             'wenn xto nicht übergeben wurde, dann taking dbTo
-            If xto = "" Then xto = class_h_db.nz(dt, 0, "SMTP_to", "")
+            If xto = "" Then xto = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_to", "")
 
             If xto <> "" Then
 
@@ -93,7 +93,7 @@ Partial Module allgemein
 
 
             'nur, wenn nicht übergeben, absender eintragen.
-            If xfrom = "" Then xfrom = class_h_db.nz(dt, 0, "SMTP_from", "")
+            If xfrom = "" Then xfrom = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_from", "")
 
             ' A sender address ending in this domain goes out only when the admin address is found
             ' in To or Cc, and then uses fixed server settings on port 587 with SSL instead of the
@@ -110,16 +110,16 @@ Partial Module allgemein
                 xpwd = "<SMTP_PASSWORD>"
             Else
 
-                xsmtp_server = class_h_db.nz(dt, 0, "SMTP_Server", "")
+                xsmtp_server = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_Server", "")
                 Try
                     ' If the stored port cannot be converted to Integer, port 25 is used.
-                    xport = class_h_db.nz(dt, 0, "SMTP_Server_Port", 25)
+                    xport = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_Server_Port", 25)
                 Catch ex As Exception
                     xport = 25
                 End Try
 
 
-                If class_h_db.nz(dt, 0, "SMTP_SSL", False) = True Then
+                If DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_SSL", False) = True Then
                     xssl = True
                 End If
 

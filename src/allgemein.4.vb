@@ -50,8 +50,8 @@ Partial Module allgemein
 
             ' ######## MAIL (HTML) ########
 
-            Dim mail_subject As String = class_h_db.nz(dt_einstellungen, 0, "Mail_subject", "Server Status")
-            Dim mail_rows_max As Long = CType(class_h_db.nz(dt_einstellungen, 0, "mail_rows_max", 2000), Long)
+            Dim mail_subject As String = DatabaseHelpers.GetNullableValue(dt_einstellungen, 0, "Mail_subject", "Server Status")
+            Dim mail_rows_max As Long = CType(DatabaseHelpers.GetNullableValue(dt_einstellungen, 0, "mail_rows_max", 2000), Long)
 
             Dim mail_subject_info As String
             Dim mail_html As String
@@ -819,7 +819,7 @@ Partial Module allgemein
                     ' into underscores, and a 14-digit timestamp. "Server Status" becomes
                     ' "Server_Status_" followed by the timestamp and ".html". FileMode.Create
                     ' overwrites a file written within the same second.
-                    file_name = Class_h.programm_verzeichnis() & Replace(mail_subject, " ", "_") & "_" & Format(Now, "yyyyMMddHHmmss") & ".html"
+                    file_name = MiscHelpers.h_current_dir() & Replace(mail_subject, " ", "_") & "_" & Format(Now, "yyyyMMddHHmmss") & ".html"
 
                     Try
                         Dim fsLog As New System.IO.FileStream(file_name, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Write)

@@ -71,11 +71,11 @@ Partial Module allgemein
             vAudit_AD_EventsIDs = vAudit_AD_EventsIDs & ";"
         End If
 
-        Dim xprogramm_path As String = Class_h.programm_verzeichnis
+        Dim xprogramm_path As String = MiscHelpers.h_current_dir
 
         v_db_name = xprogramm_path & Class_h.programm_datei & ".mdb"
 
-        If Not class_h_file.exists(v_db_name) Then
+        If Not MiscHelpers.h_existiert_datei(v_db_name) Then
             MainForm.Cursor = Cursors.Default
             MainForm.Status_fehler.Text = "Die Datei '" & xprogramm_path & Class_h.programm_datei & ".mdb' wurde nicht gefunden."
             v_db_name = ""
@@ -102,9 +102,9 @@ Partial Module allgemein
 
         vini_datei = xprogramm_path & Class_h.programm_datei & ".ini"
 
-        If Not class_h_file.exists(vini_datei) Then
+        If Not MiscHelpers.h_existiert_datei(vini_datei) Then
         Else
-            Dim xdebug_modus As String = Class_h.ini_einlesen(vini_datei, "debug")
+            Dim xdebug_modus As String = MiscHelpers.h_ini_einlesen(vini_datei, "debug")
 
             ' Only the value "1" turns on debug mode. Any other value, or a missing ini file,
             ' leaves it off.
