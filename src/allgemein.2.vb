@@ -26,6 +26,7 @@ Partial Module allgemein
 
             'wenn xto nicht übergeben wurde, dann taking dbTo
             If xto = "" Then xto = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_to", "")
+            xto_t = xto
 
             If xto <> "" Then
 

@@ -253,7 +253,7 @@ Namespace WbemScripting
         End Function
     End Class
 
-    ''' <summary>StdRegProv: the registry values are rows (hive, key, name, value) of table StdRegProv.</summary>
+    ''' <summary>StdRegProv: the registry values are rows (key, name, value) of table StdRegProv.</summary>
     Public Class StdRegProv
         Private ReadOnly store As Management.WmiStore
 
@@ -262,7 +262,7 @@ Namespace WbemScripting
         End Sub
 
         Public Function GetStringValue(hive As Long, key As String, name As String, ByRef value As String) As Integer
-            Dim found = store.Query("select * from StdRegProv where hive = " & hive & " and key = '" & key.Replace("\", "\\") & "' and name = '" & name & "'")
+            Dim found = store.Query("select * from StdRegProv where key = '" & key.Replace("\", "\\") & "' and name = '" & name & "'")
             If found.Count = 0 Then Return 1
             value = found(0)("value").ToString()
             Return 0
