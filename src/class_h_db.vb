@@ -40,7 +40,7 @@ Module class_h_db
 
     ''' <summary>
     ''' Writes every row of xdt back into xtable: all other columns are set WHERE xkey equals the
-    ''' row's value. The values go in as parameters.
+    ''' row's value as it was read (a form may have emptied its key field). The values go in as parameters.
     ''' </summary>
     Public Function dt_to_db(xdt As DataTable, xtable As String, xkey As String) As Boolean
         Try
@@ -55,7 +55,7 @@ Module class_h_db
                         cmd.Parameters.AddWithValue(xcolumn.ColumnName, xrow(xcolumn))
                     End If
                 Next
-                cmd.Parameters.AddWithValue(xkey, xrow(xkey))
+                cmd.Parameters.AddWithValue(xkey, xrow(xkey, If(xrow.HasVersion(DataRowVersion.Original), DataRowVersion.Original, DataRowVersion.Current)))
                 cmd.CommandText = "UPDATE " & xtable & " SET " & Mid(xset, 3) & " WHERE [" & xkey & "] = ?"
                 cmd.ExecuteNonQuery()
             Next
