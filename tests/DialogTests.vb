@@ -50,7 +50,7 @@ Public Class DialogTests
                           log.Add(question() & " " & grid.Rows.Count)
                       End Sub)
 
-        Assert.Equal({"Neuer Eintrag True True True False", "srv2", "Eintrag bearbeiten srv2", "True", "Eintrag löschen 1"}, log)
+        Assert.Equal({"Neuer Eintrag True True True False", "srv2", "Eintrag bearbeiten srv2", "True", "Soll der Eintrag gelöscht werden? 1"}, log)
         StartAndClose()
         Dim server As DataRow = dt_server.Rows.Cast(Of DataRow).Single()
         Assert.Equal({"srv2", "False", "True"}, {server("server_name").ToString(), server("logfile_all").ToString(), server("logfile_system").ToString()})

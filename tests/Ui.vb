@@ -25,7 +25,10 @@ Module Ui
         CallByName(box, "Checked", CallType.Let, value)
     End Sub
 
-    ''' <summary>Answers the next message box with the button of that text; returns its text.</summary>
+    ''' <summary>
+    ''' Answers the next message box with the button of that text; the function returned gives its
+    ''' message, or its title where the message is not to be had.
+    ''' </summary>
     Public Function Answer(button As String) As Func(Of String)
         Dim question As String = ""
         Dim timer As New Timer With {.Interval = 100}
@@ -34,7 +37,8 @@ Module Ui
                                        For Each control As Control In box.Controls
                                            If TypeOf control Is Button AndAlso control.Text = button Then
                                                timer.Stop()
-                                               question = box.Text
+                                               Dim text = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                               question = If(text Is Nothing, box.Text, CStr(text.GetValue(box)))
                                                CType(control, Button).PerformClick()
                                                Return
                                            End If
