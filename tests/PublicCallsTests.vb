@@ -46,7 +46,7 @@ Public Class PublicCallsTests
                      {"version", "SMTP_Server_Port", "SMTP_SSL", "mail_rows_max", "AuditFailureIsError", "File_create", "File_create_only", "Audit_AD", "LoggedOnUser"}.Select(Function(c) settings(c).ToString()))
         Assert.True(dt_einstellungen.Columns.Contains("SMTP_user") And dt_einstellungen.Columns.Contains("Mail_Subject"))
         Assert.True(dt_eventlog_suppress.Columns.Contains("message") And dt_eventlog_suppress.Columns.Contains("suppress_time"))
-        Assert.Equal(0, dt_SID_replace.Rows.Count + dt_GUID_replace.Rows.Count)
+        Assert.Equal(0L, Sql("select count(*) from SID_replace").Rows(0)(0) + Sql("select count(*) from GUID_replace").Rows(0)(0))
     End Sub
 
     <Theory>
