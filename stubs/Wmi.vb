@@ -193,28 +193,9 @@ Namespace WbemScripting
             store = xstore
         End Sub
 
-        Public Function ExecQuery(wql As String) As SWbemObjectSet
-            Return New SWbemObjectSet(store.Query(wql).Select(Function(r) New SWbemObject(store, r)).ToList())
-        End Function
-    End Class
-
-    Public Class SWbemObjectSet
-        Implements IEnumerable
-
-        Private ReadOnly items As List(Of SWbemObject)
-
-        Friend Sub New(xitems As List(Of SWbemObject))
-            items = xitems
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return items.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return items.GetEnumerator()
+        ' The program reads the result's Count and goes through it with For Each, as a list allows.
+        Public Function ExecQuery(wql As String) As List(Of SWbemObject)
+            Return store.Query(wql).Select(Function(r) New SWbemObject(store, r)).ToList()
         End Function
     End Class
 
