@@ -193,9 +193,12 @@ Partial Module allgemein
             End If
 
             If Not IsDBNull(dr("Message")) Then
-                ' The message match is a "contains" test, and "*" in the rule works as a wildcard.
-                ' Example: "disk*full" becomes Message Like '%disk%full%'.
-                xrtn = xrtn & " Message Like '%" & Replace(Replace(dr("Message"), "*", "%"), "'", "''") & "%' AND "
+                ' The message match is a "contains" test, and "*" in the rule works as a wildcard. A
+                ' DataView LIKE takes "%" only at the start and the end, so each piece gets its own
+                ' test. Example: "disk*full" becomes Message Like '%disk%' AND Message Like '%full%'.
+                For Each xteil As String In Split(dr("Message"), "*")
+                    xrtn = xrtn & " Message Like '%" & Replace(xteil, "'", "''") & "%' AND "
+                Next
             End If
 
             If Not IsDBNull(dr("suppress_server")) Then

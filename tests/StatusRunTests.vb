@@ -65,7 +65,8 @@ Public Class StatusRunTests
             "INSERT INTO eventlog_suppress VALUES (1, 'Disk', 11, NULL, 1, NULL, NULL);" &
             "INSERT INTO eventlog_suppress VALUES (2, 'W32Time', NULL, NULL, 1, '00:00-23:59', NULL);" &
             "INSERT INTO eventlog_suppress VALUES (3, 'Application Error', NULL, NULL, 1, NULL, 'srv9;srv1');" &
-            "INSERT INTO eventlog_suppress VALUES (4, NULL, 4738, 'Anzeigename*Test', 1, NULL, NULL)")
+            "INSERT INTO eventlog_suppress VALUES (4, NULL, 4738, 'Anzeigename*Test', 1, NULL, NULL);" &
+            "INSERT INTO eventlog_suppress VALUES (5, NULL, NULL, 'Ports*frei', 1, NULL, NULL)")
     End Sub
 
     <Fact>
@@ -92,7 +93,7 @@ Public Class StatusRunTests
         Assert.Contains("2 an account failed to log on (Event: 4625, Code: all)<br></a><span class=""klein"">User: hacker (2)<br></a><span class=""klein"">Computer: PC01 (10.0.0.5) (2)", html)
         Assert.Contains("1 attempted to validate the credentials for an account (Event: 4776, Code: 0xC0000064 - user logon with misspelled or unknown user account)", html)
         Assert.Contains("<h3>1 Fehler (2 unterdrückt)</h3>", html)
-        Assert.Contains("<h3>1 Warnung (1 unterdrückt)</h3>", html)
+        Assert.Contains("<h2>keine Warnungen (2 unterdrückt)</h2>", html)
         Assert.Contains("<h2>1 Informationseinträge</h2>", html)
         Assert.Contains("<h3>3 Audit-Fehler (0 unterdrückt)</h3>", html)
         ' A rule's number adds up its matches over the AD, error, warning and audit passes.
@@ -100,6 +101,7 @@ Public Class StatusRunTests
         Assert.Contains("<span class=""small"">W32Time  (2)</span>", html)
         Assert.Contains("<span class=""small"">Application Error  (3)</span>", html)
         Assert.Contains("<span class=""u"">4738 &#39;Anzeigename*Test&#39;  (0)</span>", html)
+        Assert.Contains("<span class=""small"">&#39;Ports*frei&#39;  (1)</span>", html)
     End Sub
 
     <Theory>
