@@ -352,7 +352,7 @@ Partial Class einstellungen
         '
         Me.DataGridViewTextBoxColumn1.DataPropertyName = "ID"
         Me.DataGridViewTextBoxColumn1.HeaderText = "ID"
-        Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
+        Me.DataGridViewTextBoxColumn1.Name = "ID"
         Me.DataGridViewTextBoxColumn1.Visible = False
         '
         'DataGridViewTextBoxColumn2
@@ -448,7 +448,7 @@ Partial Class einstellungen
         '
         Me.DataGridViewTextBoxColumn3.DataPropertyName = "ID"
         Me.DataGridViewTextBoxColumn3.HeaderText = "ID"
-        Me.DataGridViewTextBoxColumn3.Name = "DataGridViewTextBoxColumn3"
+        Me.DataGridViewTextBoxColumn3.Name = "ID"
         Me.DataGridViewTextBoxColumn3.Visible = False
         '
         'DataGridViewTextBoxColumn4

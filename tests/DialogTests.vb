@@ -123,18 +123,19 @@ Public Class DialogTests
                               log.Add(.Text & " " & .Server.Text & " " & .free_space_GB.Text)
                               Tick(.UncRadioButton, True)
                               log.Add(.UNC_Pfad.Enabled & " " & .Server.Enabled)
-                              .UNC_Pfad.Text = "\\nas\backup"
+                              .UNC_Pfad.Text = "\\nas\sicherung"
                               .save_btn.PerformClick()
                           End With
+                          log.Add(Selected(grid, "DataGridViewTextBoxColumn2"))
                           ClickCell(grid, 0, Row(grid, "DataGridViewTextBoxColumn2", "\\nas\daten"))
                           Answer("Yes")
                           f_einstellungen_server_laufwerke.delete_btn.PerformClick()
                       End Sub)
 
-        Assert.Equal({"True False", "C:,D:", "D: False", "D:", "Eintrag bearbeiten srv1 20,5", "True False"}, log)
+        Assert.Equal({"True False", "C:,D:", "D: False", "D:", "Eintrag bearbeiten srv1 20,5", "True False", "\\nas\sicherung"}, log)
         StartAndClose()
         Dim drive As DataRow = dt_server_laufwerke.Rows.Cast(Of DataRow).Single()
-        Assert.Equal({"\\nas\backup", "", "", "20,5"}, {drive("UNC_Pfad").ToString(), drive("server").ToString(), drive("drive").ToString(), drive("free_space_GB").ToString()})
+        Assert.Equal({"\\nas\sicherung", "", "", "20,5"}, {drive("UNC_Pfad").ToString(), drive("server").ToString(), drive("drive").ToString(), drive("free_space_GB").ToString()})
     End Sub
 
     <Theory>
@@ -188,11 +189,14 @@ Public Class DialogTests
                               .save_btn.PerformClick()
                           End With
                           ClickCell(grid, 0, Row(grid, "Code", "11"))
+                          f_einstellungen_eventlog_suppress.save_btn.PerformClick()
+                          log.Add(Selected(grid, "Code"))
+                          ClickCell(grid, 0, Row(grid, "Code", "11"))
                           Answer("Yes")
                           f_einstellungen_eventlog_suppress.delete_btn.PerformClick()
                       End Sub)
 
-        Assert.Equal({"Neuer Eintrag True", "4738", "Eintrag bearbeiten Anzeigename*Test"}, log)
+        Assert.Equal({"Neuer Eintrag True", "4738", "Eintrag bearbeiten Anzeigename*Test", "11"}, log)
         StartAndClose()
         Dim rule As DataRow = dt_eventlog_suppress.Rows.Cast(Of DataRow).Single()
         Assert.Equal({"", "4738", "08:00-17:30", "srv1;srv2"}, {rule("sourcename").ToString(), rule("eventcode").ToString(), rule("suppress_time").ToString(), rule("suppress_server").ToString()})
