@@ -59,7 +59,7 @@ Public Class DialogTests
     <Theory>
     <InlineData("", True, "Es wurde kein Server eingegeben.")>
     <InlineData("neu", False, "Es wurde kein Eventlog gewählt.")>
-    <InlineData("srv1", True, "Es gibt bereits einen Eintrag mit dem Servernamen 'srv1'.")>
+    <InlineData("SRV1", True, "Es gibt bereits einen Eintrag mit dem Servernamen 'SRV1'.")>
     Public Sub Server_dialog_does_not_save_without_name_or_event_log_or_with_a_taken_name(name As String, all As Boolean, message As String)
         Prepare()
         Dim status As String = ""
@@ -144,7 +144,7 @@ Public Class DialogTests
     <InlineData(False, "", "srv1", "C", "5", "Das eingegebene Laufwerk ist ungültig (gültig zB C:).")>
     <InlineData(False, "", "srv1", "C1", "5", "Das eingegebene Laufwerk ist ungültig (gültig zB C:).")>
     <InlineData(False, "", "srv1", "C:", "", "Es wurde kein Wert für den freien Speicherplatz eingegeben.")>
-    <InlineData(True, "\\nas\daten", "", "", "5", "Es gibt bereits einen Eintrag mit dem UNC-Pfad '\\nas\daten'.")>
+    <InlineData(True, "\\NAS\Daten", "", "", "5", "Es gibt bereits einen Eintrag mit dem UNC-Pfad '\\NAS\Daten'.")>
     Public Sub Drive_dialog_does_not_save_an_incomplete_or_taken_entry(unc As Boolean, path As String, server As String, drive As String, free As String, message As String)
         Prepare()
         Dim status As String = ""
