@@ -97,10 +97,10 @@ Partial Module allgemein
             If xfrom = "" Then xfrom = DatabaseHelpers.GetNullableValue(dt, 0, "SMTP_from", "")
 
             ' A sender address ending in this domain goes out only when the admin address is found
-            ' in To or Cc, and then uses fixed server settings on port 587 with SSL instead of the
-            ' settings row.
+            ' among all To recipients or in Cc, and then uses fixed server settings on port 587 with
+            ' SSL instead of the settings row.
             If Right(xfrom, 15) = "@sender.example" Then
-                If InStr(xto, "admin@recipient.example") = 0 And InStr(xcc, "admin@recipient.example") = 0 Then
+                If InStr(Mail1.To.ToString, "admin@recipient.example") = 0 And InStr(xcc, "admin@recipient.example") = 0 Then
                     Class_h.error_description = "Fehler beim Versenden des Mails: Ungültiger Empfänger"
                     Exit Function
                 End If

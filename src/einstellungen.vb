@@ -277,11 +277,13 @@ Public Class einstellungen
             '=====================================================================================================
             If mail_testmodus Then
                 ' In test mode the fixed test recipient must appear in To or CC, otherwise nothing
-                ' is sent.
+                ' is sent. The test mail then goes to that recipient alone.
                 If InStr(mail_to, "recipient@maker.example") = 0 And InStr(mail_cc, "recipient@maker.example") = 0 Then
                     einstellungen_klasse.status_show(Me, "Ungültiger Empfänger", True)
                     Exit Sub
                 End If
+                mail_to = "recipient@maker.example"
+                mail_cc = ""
 
                 ' In test mode, fixed server, port, SSL and login values replace whatever is in
                 ' the form.
