@@ -66,12 +66,13 @@ Module DatabaseHelpers
 
         v_db.ConnectionString = db_string
 
+        ' h_db_open does not throw, so the state of the connection tells whether it opened.
         Try
             h_db_open()
+            db_connect = v_db.State = ConnectionState.Open
         Catch ex As Exception
             db_connect = False
         Finally
-            db_connect = True
             h_db_close()
         End Try
     End Function

@@ -38,7 +38,7 @@ Public Class JetTests
         NewFolder()
         MainForm.Status_fehler.Text = ""
         v_db_name = file
-        DatabaseHelpers.db_connect(typ, "", "")
+        Assert.False(DatabaseHelpers.db_connect(typ, "", ""))
         error_description = ""
         Dim dt As DataTable = class_h_db.db_to_dt("select * from server", False, "")
 
