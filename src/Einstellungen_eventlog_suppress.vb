@@ -132,6 +132,7 @@ Public Class Einstellungen_eventlog_suppress
 
             error_description = ""
             'Neuen Datensatz anlegen, wenn ID = 0
+            ' The new ID goes into the form, so a save that fails below is retried on this row.
             If rec_id = 0 Then
                 rec_id = get_next_id(tblname)
                 Dim sqlins = "INSERT INTO " & tblname & " (ID) VALUES (" & rec_id & ")"
@@ -141,6 +142,7 @@ Public Class Einstellungen_eventlog_suppress
                     [myClass].status_show(Me, error_description, True)
                     Exit Sub
                 End If
+                ID.Text = rec_id
             End If
 
 

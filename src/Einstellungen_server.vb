@@ -70,7 +70,8 @@ Public Class Einstellungen_server
 
 
             ' A new entry first gets a row holding only its ID. The row is then read back, so new
-            ' and edited entries go through the same dt_save and dt_to_db steps.
+            ' and edited entries go through the same dt_save and dt_to_db steps. The ID goes into
+            ' the form, so a save that fails below is retried on this row, not on another new one.
             If id_akt = 0 Then
                 'Erstelle neue ID
                 id_akt = get_next_id(tabname)
@@ -83,6 +84,7 @@ Public Class Einstellungen_server
                     my_class.status_show(Me, error_description, True)
                     Exit Sub
                 End If
+                ID.Text = id_akt
             End If
 
             'Satz zu id lesen

@@ -137,7 +137,8 @@ Public Class Einstellungen_server_laufwerke
             'neu anlegen
             If id_server_laufwerke = 0 Then
                 ' A new entry first gets a row holding only its ID. After that, new and existing
-                ' entries take the same load-change-save path.
+                ' entries take the same load-change-save path. The ID goes into EntryIdBox, so a
+                ' save that fails below is retried on this row, not on another new one.
                 id_server_laufwerke = get_next_id(tabelle_server_laufwerke)
                 Dim sql As String = "INSERT INTO " & tabelle_server_laufwerke & " (ID) VALUES (" & id_server_laufwerke & ")"
                 error_description = ""
@@ -147,6 +148,7 @@ Public Class Einstellungen_server_laufwerke
 
                     GoTo Exit_
                 End If
+                EntryIdBox.Text = id_server_laufwerke
             End If
 
             'zugriffsdaten ändern

@@ -114,6 +114,10 @@ Public Class DialogTests
                               list.Laufwerk_cbo.SelectedIndex = 1
                               list.uebernehmen_btn.PerformClick()
                               log.Add(.Drive.Text & " " & list.Visible)
+                              ' A save that fails is retried on the row it made.
+                              .free_space_GB.Text = "viel"
+                              Answer("OK")
+                              .save_btn.PerformClick()
                               .free_space_GB.Text = "20,5"
                               .save_btn.PerformClick()
                           End With
@@ -136,6 +140,7 @@ Public Class DialogTests
         StartAndClose()
         Dim drive As DataRow = dt_server_laufwerke.Rows.Cast(Of DataRow).Single()
         Assert.Equal({"\\nas\sicherung", "", "", "20,5"}, {drive("UNC_Pfad").ToString(), drive("server").ToString(), drive("drive").ToString(), drive("free_space_GB").ToString()})
+        Assert.Equal(1, Sql("select * from server_laufwerke").Rows.Count)
     End Sub
 
     <Theory>
