@@ -10,7 +10,8 @@ Module Update
         ' CInt rounds the double to the nearest integer, with halves going to the even number. For
         ' example, 2.5 becomes 2.
         xversion = CInt(DatabaseHelpers.h_get_db_wert_double("select version from einstellungen"))
-        programversion = 3
+        ' The schema version that update_tables brings a database up to.
+        programversion = 17
 
         If xversion > programversion Then
             MsgBox("Es wurde eine alte Programmversion aufgerufen!", MsgBoxStyle.Critical, "")

@@ -51,7 +51,7 @@ Public Class PublicCallsTests
 
     <Theory>
     <InlineData(2, 17)>
-    <InlineData(3, 3)>
+    <InlineData(3, 17)>
     Public Sub Update_check_brings_an_older_database_up_to_date(stored As Integer, after As Integer)
         NewFolder()
         StartAndClose()
