@@ -57,10 +57,12 @@ Partial Module allgemein
                     zähler = InStr(ymessage, y_suchen)
                     If zähler > 0 Then
                         ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                        ' As for event 2, everything up to the next colon is returned, trimmed.
+                        ' Everything up to the next colon, without the next field's label, the
+                        ' last word before that colon, is returned, trimmed.
                         zähler = InStr(ymessage, ":")
                         If zähler > 0 Then
                             x_wert = Trim(Left(ymessage, zähler - 1))
+                            If InStrRev(x_wert, " ") > 0 Then x_wert = Trim(Left(x_wert, InStrRev(x_wert, " ")))
                         End If
                     End If
                     If x_wert <> "" Then
@@ -82,7 +84,7 @@ Partial Module allgemein
                     Try
                         zähler = InStr(ymessage, y_suchen)
                         If zähler > 0 Then
-                            ymessage = Mid(ymessage, zähler + Len(y_suchen))
+                            ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
                             zähler = InStr(ymessage, " ")
                             If zähler > 0 Then
                                 ' Left keeps the space at zähler, which Trim then removes.

@@ -81,6 +81,12 @@ Public Class PublicCallsTests
     End Sub
 
     <Fact>
+    Public Sub Security_event_computer_ends_where_the_next_field_begins()
+        Assert.Equal("::ffff:10.0.0.5->srv1", einlesen_eventlog_security_computername("Kontoname: mmuster Netzwerkinformationen: Clientadresse: ::ffff:10.0.0.5 Clientport: 49152", 4768, "srv1"))
+        Assert.Equal("VPN Server", einlesen_eventlog_security_computername("Client: Clientanzeigenname: VPN Server Client-IP-Adresse: 10.0.0.1", 6273, "srv1"))
+    End Sub
+
+    <Fact>
     Public Sub Helpers_give_what_their_comments_say()
         NewFolder()
         Dim day As New Date(2026, 3, 4, 5, 6, 7)
