@@ -421,6 +421,10 @@ Partial Module allgemein
         Try
             dt_einstellungen = class_h_db.db_to_dt("select * from einstellungen", False, "")
 
+            ' Expects at least one row in "einstellungen": without it (or without the table) this
+            ' throws, and the window shows the error. update_tables may change the tables, so the
+            ' settings are read a second time below to see the migrated state.
+            Update.update_tables(dt_einstellungen.Rows(0)("version"))
         Catch ex As Exception
             v_db_zugriff_fehler = True
             MainForm.Status_fehler.Text = "Auf die Tabelle 'einstellungen' kann nicht zugegriffen werden (" & Err.Description & ")."
@@ -430,10 +434,6 @@ Partial Module allgemein
             start_10()
             Exit Sub
         End Try
-
-        ' Expects at least one row in "einstellungen". update_tables may change the tables, so the
-        ' settings are read a second time below to see the migrated state.
-        Update.update_tables(dt_einstellungen.Rows(0)("version"))
 
 
         Try

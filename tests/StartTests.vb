@@ -19,13 +19,16 @@ Public Class StartTests
         Assert.True(dt_eventlog.Columns.Contains("sec_Username"))
     End Sub
 
-    <Fact>
-    Public Sub Start_without_database_shows_the_error_and_closes_by_itself()
-        NewFolder(withDatabase:=False)
+    <Theory>
+    <InlineData(False, "Die Datei 'ServerStatus.mdb' wurde nicht gefunden.")>
+    <InlineData(True, "Auf die Tabelle 'einstellungen' kann nicht zugegriffen werden (There is no row at position 0.).")>
+    Public Sub Start_without_database_or_settings_row_shows_the_error_and_closes_by_itself(withDatabase As Boolean, message As String)
+        NewFolder(withDatabase)
+        If withDatabase Then Sql("DELETE FROM einstellungen")
         Dim ticks As Integer = vProgramm_abbruch_tick
         Start()
 
-        Assert.Equal("Die Datei 'ServerStatus.mdb' wurde nicht gefunden.", MainForm.Status_fehler.Text)
+        Assert.Equal(message, MainForm.Status_fehler.Text)
         Assert.False(MainForm.Timer_Run.Enabled)
         Assert.False(MainForm.Button1.Enabled)
         Assert.Equal(ticks + 1, vProgramm_abbruch_tick)
