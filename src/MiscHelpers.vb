@@ -205,9 +205,9 @@ Module MiscHelpers
             buf = buf & Format(DatePart(DateInterval.Second, xdate), "00")
         End If
         buf = buf & ".000000"
-        ' The offset is always +060 minutes, whatever the local time zone, so the result has the
-        ' shape yyyyMMddHHmmss.000000+060.
-        buf = buf & "+060"
+        ' The offset is the local time zone's minutes from UTC at that date, so in German summer
+        ' time the result has the shape yyyyMMddHHmmss.000000+120.
+        buf = buf & Format(TimeZoneInfo.Local.GetUtcOffset(xdate).TotalMinutes, "+000;-000")
 
         date_to_wmidate = buf
     End Function

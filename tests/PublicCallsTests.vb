@@ -92,6 +92,7 @@ Public Class PublicCallsTests
         Dim day As New Date(2026, 3, 4, 5, 6, 7)
         Assert.Equal({"#03/04/2026 05:06:07#", "#03/04/2026 00:00:00#", "'04-03-2026 05:06:07'", "'04-03-2026 00:00:00'"},
                      {MiscHelpers.h_sql_datum(day, 1, False), MiscHelpers.h_sql_datum(day, 1, True), MiscHelpers.h_sql_datum(day, 2, False), MiscHelpers.h_sql_datum(day, 2, True)})
+        Assert.Equal(WmiTime(0).Substring(21), MiscHelpers.date_to_wmidate(Now, False).Substring(21))
         Assert.Equal({"1234.50", "1235", "0.125"}, {MiscHelpers.h_sql_zahl(1234.5, 2), MiscHelpers.h_sql_zahl(1234.5, 0), MiscHelpers.h_sql_zahl(0.125, 3)})
         IO.Directory.CreateDirectory("daten")
         Assert.Equal({True, False}, {MiscHelpers.h_existiert_ordner("daten"), MiscHelpers.h_existiert_ordner("fehlt")})
