@@ -205,8 +205,8 @@ Public Class einstellungen
         Dim spalte As Integer = e.ColumnIndex
 
         ' The hand cursor depends on the column name "bearbeiten". The other two grids check
-        ' column index 0 instead.
-        Dim spaltename As String = Me.server_datagridview.Columns.Item(e.ColumnIndex).Name
+        ' column index 0 instead. The row header (index -1) has no name and gets "".
+        Dim spaltename As String = New Class_Allgemein().gridview_get_columname(Me.server_datagridview, e.ColumnIndex)
 
         If spaltename = "bearbeiten" Then
             Me.server_datagridview.Cursor = Cursors.Hand

@@ -12,10 +12,20 @@ Public Class SettingsTests
     <Fact>
     Public Sub Settings_window_opens_filled_and_saves_the_mail_settings()
         Prepare()
-        Dim servers As String = "", drives As Integer, rules As Integer, server As String = "", status As String = ""
+        Dim servers As String = "", drives As Integer, rules As Integer, server As String = "", status As String = "", cursors As String = ""
         StartAndClose(Sub()
                           OpenSettings()
                           With f_einstellungen
+                              ' The mouse over the edit column, then over the row header: Windows Forms
+                              ' raises CellMouseEnter with column -1 there (Mono's grid does not).
+                              Try
+                                  For Each column In {0, -1}
+                                      GetType(einstellungen).GetMethod("backups_datagridview_CellMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f_einstellungen, {.server_datagridview, New DataGridViewCellEventArgs(column, 0)})
+                                      cursors &= .server_datagridview.Cursor.ToString() & " "
+                                  Next
+                              Catch ex As Exception
+                                  cursors = ex.InnerException.Message
+                              End Try
                               servers = String.Join(",", .server_datagridview.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Server").Value))
                               drives = .server_laufwerke_DataGridView.Rows.Count
                               rules = .Eventlog_supress_DataGridView.Rows.Count
@@ -29,6 +39,7 @@ Public Class SettingsTests
                       End Sub)
 
         Assert.Equal("alpha,srv1", servers)
+        Assert.Equal("[Cursor:Hand] [Cursor:Default] ", cursors)
         Assert.Equal(1, drives)
         Assert.Equal(1, rules)
         Assert.Equal("mail.firma.example", server)
