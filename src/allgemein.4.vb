@@ -280,9 +280,9 @@ Partial Module allgemein
                                 IsDBNull(datarow("eventcode")) And _
                                 IsDBNull(datarow("message"))) Then
 
-                                ' The rule's own filter from suppress_filter_sqlwhere is what
-                                ' RowFilter receives here.
-                                s_vwhere = suppress_filter_sqlwhere(datarow)
+                                ' The rule's own filter from suppress_filter_sqlwhere is added to
+                                ' the type restriction, as in the other passes.
+                                s_vwhere = s_vwhere & " AND " & suppress_filter_sqlwhere(datarow)
 
                                 Try
                                     dv_temp = New DataView
@@ -573,9 +573,11 @@ Partial Module allgemein
                     End If
                     If Not IsDBNull(datarow("message")) Then
                         ' Single quotes are doubled so the text stays one RowFilter literal. The
-                        ' message is a substring match, and any * or % inside the stored text acts
-                        ' as a wildcard in DataView LIKE.
-                        s_vwhere = s_vwhere & " AND Message like '%" & Replace(datarow("message").ToString, "'", "''") & "%'"
+                        ' message is a substring match; as in suppress_filter_sqlwhere, each
+                        ' "*"-separated piece gets its own LIKE, which takes "%" only at its ends.
+                        For Each xteil As String In Split(datarow("message").ToString, "*")
+                            s_vwhere = s_vwhere & " AND Message like '%" & Replace(xteil, "'", "''") & "%'"
+                        Next
                     End If
                     Try
                         dv_temp = New DataView

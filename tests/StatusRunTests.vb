@@ -97,9 +97,10 @@ Public Class StatusRunTests
         Assert.Contains("<h2>1 Informationseinträge</h2>", html)
         Assert.Contains("<h3>3 Audit-Fehler (0 unterdrückt)</h3>", html)
         ' A rule's number adds up its matches over the AD, error, warning and audit passes.
-        Assert.Contains("<span class=""small"">Disk 11  (3)</span>", html)
-        Assert.Contains("<span class=""small"">W32Time  (2)</span>", html)
-        Assert.Contains("<span class=""small"">Application Error  (3)</span>", html)
+        ' The AD pass counts audit failures only.
+        Assert.Contains("<span class=""small"">Disk 11  (2)</span>", html)
+        Assert.Contains("<span class=""small"">W32Time  (1)</span>", html)
+        Assert.Contains("<span class=""small"">Application Error  (2)</span>", html)
         Assert.Contains("<span class=""u"">4738 &#39;Anzeigename*Test&#39;  (0)</span>", html)
         Assert.Contains("<span class=""small"">&#39;Ports*frei&#39;  (1)</span>", html)
     End Sub
