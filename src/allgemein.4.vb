@@ -250,12 +250,12 @@ Partial Module allgemein
                                 If anz_suppressed > 0 Then
                                     mail_html = mail_html & " (" & anz_suppressed & " underdrückt)"
                                 End If
-                                mail_html = mail_html & "  Event: " & ad_event_ids(z) & " - " & einlesen_AD_EventID_text(ad_event_ids(z)) & "<br></a>"
+                                mail_html = mail_html & "  Event: " & ad_event_ids(z) & " - " & einlesen_AD_EventID_text(ad_event_ids(z)) & "<br></span>"
                                 For j = 0 To dv_AD_temp.Count - 1
                                     beschreibung = beschreibung & System.Net.WebUtility.HtmlEncode(dv_AD_temp(j).Item("AD_Message").ToString) & "<br>"
                                 Next
 
-                                mail_html = mail_html & "<span Class=""klein"">" & beschreibung & "<br><br></a>"
+                                mail_html = mail_html & "<span Class=""klein"">" & beschreibung & "<br><br></span>"
 
                             Catch ex As Exception
                                 Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, "create_mail()", "AD (not suppressed)", Err.Description)
@@ -338,7 +338,7 @@ Partial Module allgemein
                                 ' "9:05".
                                 text = text & Hour(dv_temp4(i).Item("Zeitpunkt")) & ":" & Format(Minute(dv_temp4(i).Item("Zeitpunkt")), "00")
 
-                                mail_html = mail_html & "<span Class=""klein"">" & System.Net.WebUtility.HtmlEncode(text) & "<br><br></a>"
+                                mail_html = mail_html & "<span Class=""klein"">" & System.Net.WebUtility.HtmlEncode(text) & "<br><br></span>"
 
                             Next
 

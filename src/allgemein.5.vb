@@ -140,7 +140,7 @@ Partial Module allgemein
 
             ' The leading number is the count of all matching rows, not only of the entries listed
             ' below.
-            tmp_text &= "<span Class=""normal"">" & dvgroup.Count() & " " & tmp & "<br></a>"
+            tmp_text &= "<span Class=""normal"">" & dvgroup.Count() & " " & tmp & "<br></span>"
             Dim tmp_feldname As String = ""
             Dim tmp_feldname2 As String = "Anz"
             Dim tmp_bezeichner As String = ""
@@ -176,7 +176,7 @@ Partial Module allgemein
                         tmp = Left(tmp, Len(tmp) - 2)
                     End If
                     If tmp <> "" Then
-                        tmp_text &= "<span class=""klein"">" & tmp_bezeichner & tmp & "<br></a>"
+                        tmp_text &= "<span class=""klein"">" & tmp_bezeichner & tmp & "<br></span>"
                     End If
                 Catch ex As Exception
                     Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, "create_mail_security()", tmp_feldname, Err.Description)
