@@ -76,7 +76,7 @@ Partial Module allgemein
                 tmp_filter &= " AND  Sec_Errorcode = '" & Replace(xerrorcode, "'", "''") & "'"
                 tmp &= ", Code: " & xerrorcode
                 Select Case xerrorcode
-                    Case "0XC000005E" 'Event 6273 
+                    Case "0xC000005E" 'Event 6273 
                         tmp &= " - currently no logon servers available to service the logon request"
                     Case "0xC0000064" 'Event 4776, 529
                         tmp &= " - user logon with misspelled or unknown user account"
@@ -84,17 +84,17 @@ Partial Module allgemein
                         tmp &= " - user logon with misspelled or bad password"
                     Case "0xC000006D" 'Event 4625, 4776
                         tmp &= " - this is either due to a bad username or authentication information"
-                    Case "0XC000006E" 'Event 4776
+                    Case "0xC000006E" 'Event 4776
                         tmp &= " - Unknown user name or bad password"
                     Case "0xC0000071" 'Event 4776, 4625, 4771
                         tmp &= " - User logon with expired password"
                     Case "0xC0000072" 'Event 4776, 4625
                         tmp &= " - User logon to account disabled by administrator"
-                    Case "0XC0000133" 'Event 4776, 4625, 4771
+                    Case "0xC0000133" 'Event 4776, 4625, 4771
                         tmp &= " - Clocks between DC and other computer too far out of sync"
                     Case "0xC0000234" 'Event 4776, 4625, 4771
                         tmp &= " - User logon with account locked"
-                    Case "ox6" 'Event 4625
+                    Case "0x6" 'Event 4625
                         tmp &= " - The username doesn’t exist"
                 End Select
             End If
