@@ -352,13 +352,14 @@ Partial Module allgemein
                 Catch ex As Exception
                     Try
                         ' The same options are reused with Connect-level authentication as a
-                        ' second attempt. If that fails too, Nothing is returned without a log
-                        ' entry.
+                        ' second attempt. If that fails too, the error goes on to the Catch below,
+                        ' which logs it and returns Nothing with the reason in error_description.
                         oConn.Authentication = System.Management.AuthenticationLevel.Connect
                         Dim OScope As New System.Management.ManagementScope("\\" & xpc & "\root\cimv2", oConn)
                         OScope.Connect()
                         Return OScope
                     Catch ex1 As Exception
+                        Throw
                     End Try
                 End Try
             Catch ex2 As Exception

@@ -81,7 +81,7 @@ Public Class DialogTests
     <Theory>
     <InlineData("srv1", "No", "WMI-Zugriff OK." & vbCrLf & "Microsoft Windows Server 2019 Standard Service Pack 0")>
     <InlineData("srv1", "Yes", "WMI-Zugriff OK (Eventlog)." & vbCrLf & "Microsoft Windows Server 2019 Standard Service Pack 0")>
-    <InlineData("srv9", "", "WMI-Zugriff Fehler ().")>
+    <InlineData("srv9", "", "WMI-Zugriff Fehler (Der RPC-Server ist nicht verfügbar. (srv9)).")>
     Public Sub Server_dialog_tests_WMI_access(name As String, eventlog As String, message As String)
         Prepare()
         Dim status As String = ""
