@@ -142,10 +142,12 @@ Module DatabaseHelpers
         cmd.CommandText = xsql
 
         Try
-            ' Returns the number of affected rows. A failed statement returns 0.
+            ' Returns the number of affected rows. A failed statement returns 0 and leaves its
+            ' reason in error_description.
             h_db_execute_sql = cmd.ExecuteNonQuery()
 
         Catch ex As Exception
+            error_description = ex.Message
         End Try
 
         h_db_close()

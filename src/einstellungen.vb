@@ -488,8 +488,10 @@ Public Class einstellungen
                 Else
                     sql = "UPDATE einstellungen SET AuditFailureIsError = false"
                 End If
-                ' This writes immediately, without waiting for the save button.
+                ' This writes immediately, without waiting for the save button. A failure is shown.
+                error_description = ""
                 DatabaseHelpers.h_db_execute_sql(sql)
+                If error_description <> "" Then Call New Class_einstellungen().status_show(Me, error_description, True)
             End If
         Catch ex As Exception
         End Try
