@@ -155,14 +155,15 @@ Partial Module allgemein
 
                             Dim logonID = item.GetPropertyValue("LogonId")
                             Dim LogonText As String = zclass.logontype_to_text(item.GetPropertyValue("LogonType"))
-                            Dim Zeitpunkt = Format(zclass.wmidate_to_date(item.GetPropertyValue("StartTime")), "dd.MM.yyyy HH:mm:ss")
+                            Dim Startzeit As Date = zclass.wmidate_to_date(item.GetPropertyValue("StartTime"))
+                            Dim Zeitpunkt = Format(Startzeit, "dd.MM.yyyy HH:mm:ss")
 
                             Dim count As Integer = 0
+                            imNewSet = False
                             Try
                                 Dim benutzer = New ManagementObjectSearcher(scope.Path.ToString, "Associators of {Win32_LogonSession.LogonId=" & logonID & "} " _
                                           & "Where AssocClass=Win32_LoggedOnUser Role=Dependent").Get
 
-                                imNewSet = False
 
                                 ' When a session has several associated accounts, the row uses the
                                 ' last one.
@@ -212,7 +213,7 @@ Partial Module allgemein
                             End If
 
                             If imNewSet = True Then
-                                If Zeitpunkt > gestern Then
+                                If Startzeit > gestern Then
                                     Dim drU As DataRow
 
                                     drU = dt_LoggedOnUser.NewRow
@@ -220,7 +221,7 @@ Partial Module allgemein
                                     drU.Item("Username") = newUser
                                     drU.Item("computer") = xpc
                                     drU.Item("LogonType") = LogonText
-                                    drU.Item("Zeitpunkt") = Zeitpunkt
+                                    drU.Item("Zeitpunkt") = Startzeit
 
                                     dt_LoggedOnUser.Rows.Add(drU)
                                 End If
