@@ -127,9 +127,11 @@ Module MiscHelpers
                 End If
                 x_line = Trim(x_line)
                 h_ini_einlesen = x_line
+                foImp.Close()
                 Exit Function ' Beenden, weil Eintrag gefunden
             End If
         Loop
+        foImp.Close()
         h_ini_einlesen = "" '//falls nicht gefunden
     End Function
 

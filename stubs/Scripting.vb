@@ -88,6 +88,9 @@ Namespace Scripting
         Public Function ReadLine() As String
             Return reader.ReadLine()
         End Function
+        Public Sub Close()
+            reader.Dispose()
+        End Sub
     End Class
 
 End Namespace
