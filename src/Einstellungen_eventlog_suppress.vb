@@ -66,9 +66,9 @@ Public Class Einstellungen_eventlog_suppress
 
                 If feldinhalt = "" Then
                     ' The source may stay empty only when the event ID appears in
-                    ' vAudit_AD_EventsIDs. InStr matches substrings, so "47" also counts if the
-                    ' list holds "4720".
-                    If Not (eventcode <> "" And InStr(vAudit_AD_EventsIDs, eventcode) > 0) Then
+                    ' vAudit_AD_EventsIDs. The ";" on both sides match whole IDs only, so "47"
+                    ' does not count for "4720".
+                    If Not (eventcode <> "" And InStr(";" & vAudit_AD_EventsIDs, ";" & eventcode & ";") > 0) Then
                         description = "Es wurde keine Source eingegeben."
                         [myClass].status_show(Me, description, True)
                         cMe.Focus()
