@@ -70,7 +70,8 @@ Partial Module allgemein
 
     ''' <summary>
     ''' Returns the "Sicherheits-ID:" value of the target section, ending at the next "Kontoname:".
-    ''' Only 4622, 4722 and 4725 look under "Zielkonto:". Every other code looks under "Mitglied:".
+    ''' The sections are those of einlesen_eventlog_AD_username: 4720 looks under "Neues Konto:",
+    ''' the account codes under "Zielkonto:", every other code under "Mitglied:".
     ''' </summary>
     Public Function einlesen_eventlog_AD_SID(xmessage As String, xeventcode As Integer) As String
         Dim Message As String = xmessage
@@ -79,7 +80,9 @@ Partial Module allgemein
         Dim Suchposition As Integer = 0
         Try
             Select Case xeventcode
-                Case 4622, 4722, 4725
+                Case 4720
+                    Suchstring = "Neues Konto:"
+                Case 4622, 4722, 4723, 4724, 4725, 4726, 4738
                     Suchstring = "Zielkonto:"
                 Case Else
                     Suchstring = "Mitglied:"
