@@ -38,11 +38,13 @@ Public Class Class_Allgemein
         bounds = New Rectangle(voffset_schatten, f.Height - voffset_schatten, f.Width, f.Height)
         Dim linearGradientBrush As System.Drawing.Drawing2D.LinearGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(bounds, Color.DarkGray, Color.WhiteSmoke, Drawing.Drawing2D.LinearGradientMode.Vertical)
         e.Graphics.FillRectangle(Brushes.DarkGray, bounds)
+        linearGradientBrush.Dispose()
 
 
         bounds = New Rectangle(f.Width - voffset_schatten, voffset_schatten, f.Width, f.Height)
         linearGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(bounds, Color.DarkGray, Color.WhiteSmoke, Drawing.Drawing2D.LinearGradientMode.Horizontal)
         e.Graphics.FillRectangle(Brushes.DarkGray, bounds)
+        linearGradientBrush.Dispose()
 
     End Sub
     ''' <summary>

@@ -236,5 +236,6 @@ Public Class Einstellungen_eventlog_suppress
         ' runs past the 622-pixel client width and is clipped.
         formGraphics.DrawLine(myPen, 0, 275, 900, 275)
         formGraphics.DrawLine(myPen, 0, 35, 900, 35)
+        myPen.Dispose()
     End Sub
 End Class

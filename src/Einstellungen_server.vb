@@ -206,6 +206,7 @@ Public Class Einstellungen_server
         ' right edge.
         elements_zeichnen.DrawLine(Linien_farbe, 0, 37, 900, 37)
         elements_zeichnen.DrawLine(Linien_farbe, 0, 155, 900, 155)
+        Linien_farbe.Dispose()
     End Sub
 
     Private Sub wmi_test_btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wmi_test_btn.Click

@@ -275,6 +275,7 @@ Exit_:
         ' width of 900 is larger than the 627-pixel client area, so the line always spans the
         ' whole form.
         e.Graphics.DrawLine(pen, 0, 208, 900, 208)
+        pen.Dispose()
 
     End Sub
 
