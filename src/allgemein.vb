@@ -270,17 +270,17 @@ Partial Module allgemein
                 Dim xheute As Date = Today
                 Dim xgestern As Date = DateAdd(DateInterval.Day, -1, Now)
 
-                ' The date text is built as dd/MM/yyyy with fixed separators, so it does not
-                ' depend on the regional date format.
-                Dim xheute_text As String = Format(xheute, "dd") & "/" & Format(xheute, "MM") & "/" & Year(xheute)
-                Dim xgestern_text As String = Format(xgestern, "dd") & "/" & Format(xgestern, "MM") & "/" & Year(xgestern)
+                ' The date text is built as MM/dd/yyyy with fixed separators and goes into #...#,
+                ' the filter's date literal, so it does not depend on the regional date format.
+                Dim xheute_text As String = Format(xheute, "MM") & "/" & Format(xheute, "dd") & "/" & Year(xheute)
+                Dim xgestern_text As String = Format(xgestern, "MM") & "/" & Format(xgestern, "dd") & "/" & Year(xgestern)
 
 
                 ' The comparisons are strict, so events written exactly at the start or end time
                 ' are not matched. The result ends in " AND ", like the other parts of
                 ' suppress_filter_sqlwhere.
-                xrtn = xrtn & " ((timewritten > '" & xheute_text & " " & xvon & "' AND timewritten < '" & xheute_text & " " & xbis & "') OR "
-                xrtn = xrtn & "(timewritten > '" & xgestern_text & " " & xvon & "' AND timewritten < '" & xgestern_text & " " & xbis & "')) AND "
+                xrtn = xrtn & " ((timewritten > #" & xheute_text & " " & xvon & "# AND timewritten < #" & xheute_text & " " & xbis & "#) OR "
+                xrtn = xrtn & "(timewritten > #" & xgestern_text & " " & xvon & "# AND timewritten < #" & xgestern_text & " " & xbis & "#)) AND "
 
             End If
 
