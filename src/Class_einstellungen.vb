@@ -27,7 +27,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Sub server_bearbeiten(xid As Long, xzeile As Integer)
         Dim ToolTips As New ToolTip()
-        Dim tablemane As String = "server"
+        Dim tablename As String = "server"
         Try
             ' Any earlier dialog is closed first so only one is open; closing one that was never
             ' created throws and is ignored.
@@ -57,7 +57,7 @@ Public Class Class_einstellungen
             ' Load failure is read from error_description, so it is cleared first to keep an
             ' earlier message from aborting this load.
             error_description = ""
-            dt = db_to_dt("select * from " & tablemane & " where id =" & xid, False, "")
+            dt = db_to_dt("select * from " & tablename & " where id =" & xid, False, "")
             If error_description <> "" Then
                 MsgBox("Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ").", MsgBoxStyle.Critical, vcaption)
                 Return
@@ -118,7 +118,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Sub server_laufwerke_bearbeiten(xid As Long, xzeile As Integer)
         Dim ToolTips As New ToolTip()
-        Dim tablemane As String = "server_laufwerke"
+        Dim tablename As String = "server_laufwerke"
         Try
             f_einstellungen_server_laufwerke.Close()
         Catch ex As Exception
@@ -137,7 +137,7 @@ Public Class Class_einstellungen
         Dim dt As New DataTable
         If xid <> Nothing Then
             error_description = ""
-            dt = db_to_dt("select * from " & tablemane & " where id =" & xid, False, "")
+            dt = db_to_dt("select * from " & tablename & " where id =" & xid, False, "")
             If error_description <> "" Then
                 MsgBox("Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ").", MsgBoxStyle.Critical, vcaption)
                 Return
@@ -177,7 +177,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Sub eventlog_suppress_bearbeiten(xid As Long, xzeile As Integer)
         Dim ToolTips As New ToolTip()
-        Dim tablemane As String = "eventlog_suppress"
+        Dim tablename As String = "eventlog_suppress"
         Try
             f_einstellungen_eventlog_suppress.Close()
         Catch ex As Exception
@@ -197,7 +197,7 @@ Public Class Class_einstellungen
         Dim dt As New DataTable
         If xid <> Nothing Then
             error_description = ""
-            dt = db_to_dt("select * from " & tablemane & " where id =" & xid, False, "")
+            dt = db_to_dt("select * from " & tablename & " where id =" & xid, False, "")
             If error_description <> "" Then
                 MsgBox("Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ").", MsgBoxStyle.Critical, vcaption)
                 Return
@@ -227,14 +227,14 @@ Public Class Class_einstellungen
     ''' Builds and shows the settings form; with no database name set it does nothing.
     ''' </summary>
     Sub einstellungen_öffnen()
-        Dim clss_ss As New Class_ServerStatus()
+        Dim cServerStatus As New Class_ServerStatus()
         If v_db_name = "" Then Return
         ' Clears any earlier error from the status display before loading.
-        clss_ss.status_fehler_show("", True)
+        cServerStatus.status_fehler_show("", True)
         error_description = ""
         dt_einstellungen = db_to_dt("select * from einstellungen", True, "")
         If error_description <> "" Then
-            clss_ss.status_fehler_show(error_description, True)
+            cServerStatus.status_fehler_show(error_description, True)
             Return
         End If
         ' Runs only once the settings row has loaded. A later early return leaves this timer
@@ -284,7 +284,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Function server_datagridview_view(ByVal xid As Long) As Boolean
         server_datagridview_view = False
-        Dim clss_ss As New Class_ServerStatus()
+        Dim cServerStatus As New Class_ServerStatus()
         Try
 
 
@@ -292,7 +292,7 @@ Public Class Class_einstellungen
             error_description = ""
             dt = db_to_dt("select * from server order by server_name", True, "")
             If error_description <> "" Then
-                clss_ss.status_fehler_show("Beim Laden der Einstellungen (Server) ist ein Fehler aufgetreten (" & error_description & ").", True)
+                cServerStatus.status_fehler_show("Beim Laden der Einstellungen (Server) ist ein Fehler aufgetreten (" & error_description & ").", True)
                 Return False
             End If
             With f_einstellungen.server_datagridview
@@ -356,7 +356,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Function eventlog_supress_datagridview_view(ByVal xid As Long) As Boolean
         eventlog_supress_datagridview_view = False
-        Dim clss_ss As New Class_ServerStatus()
+        Dim cServerStatus As New Class_ServerStatus()
         Try
 
 
@@ -364,7 +364,7 @@ Public Class Class_einstellungen
             error_description = ""
             dt = db_to_dt("select * from eventlog_suppress order by sourcename, eventcode, message", True, "")
             If error_description <> "" Then
-                clss_ss.status_fehler_show("Beim Laden der Einstellungen (Eventlog supress) ist ein Fehler aufgetreten (" & error_description & ").", True)
+                cServerStatus.status_fehler_show("Beim Laden der Einstellungen (Eventlog supress) ist ein Fehler aufgetreten (" & error_description & ").", True)
                 Return False
             End If
             With f_einstellungen.Eventlog_supress_DataGridView
@@ -424,7 +424,7 @@ Public Class Class_einstellungen
     ''' </summary>
     Function server_laufwerke_datagridview_view(ByVal xid As Long) As Boolean
         server_laufwerke_datagridview_view = False
-        Dim clss_ss As New Class_ServerStatus()
+        Dim cServerStatus As New Class_ServerStatus()
         Try
 
 
@@ -432,7 +432,7 @@ Public Class Class_einstellungen
             error_description = ""
             dt = db_to_dt("select * from server_laufwerke order by unc_pfad, server, drive", True, "")
             If error_description <> "" Then
-                clss_ss.status_fehler_show("Beim Laden der Einstellungen (Laufwerke) ist ein Fehler aufgetreten (" & error_description & ").", True)
+                cServerStatus.status_fehler_show("Beim Laden der Einstellungen (Laufwerke) ist ein Fehler aufgetreten (" & error_description & ").", True)
                 Return False
             End If
             With f_einstellungen.server_laufwerke_DataGridView

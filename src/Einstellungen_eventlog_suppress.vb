@@ -1,6 +1,6 @@
 Public Class Einstellungen_eventlog_suppress
     Private Sub delete_btn_Click(sender As Object, e As EventArgs) Handles delete_btn.Click
-        Dim [myClass] As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         ' No is the default button, so pressing Enter does not delete the rule.
         If MsgBox("Soll der Eintrag gelöscht werden?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Eintrag löschen") = vbNo Then Exit Sub
         Dim tblname = "eventlog_suppress"
@@ -17,28 +17,28 @@ Public Class Einstellungen_eventlog_suppress
             'Löschen
             db_execute("delete * from " & tblname & " where id = " & rec_id, False)
             If error_description <> "" Then
-                [myClass].status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
                 Exit Sub
             Else
-                [myClass].status_show(Me, "Eintrag wurde gelöscht.", False)
-                Call [myClass].status_ausblenden(Me, 1)
+                cEinstellungen.status_show(Me, "Eintrag wurde gelöscht.", False)
+                Call cEinstellungen.status_ausblenden(Me, 1)
                 ' Refresh the grid. Delete passes 0, while save passes the saved ID.
-                [myClass].eventlog_supress_datagridview_view(0)
+                cEinstellungen.eventlog_supress_datagridview_view(0)
                 Me.Close()
             End If
         Catch ex As Exception
-            [myClass].status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
         End Try
     End Sub
     Private Sub save_btn_Click(sender As Object, e As EventArgs) Handles save_btn.Click
 
-        Dim [myClass] As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         Dim feldname As String
         Dim feldinhalt As String
         Dim description As String
         Dim cMe As Control
         ' Clears any message left from an earlier attempt.
-        [myClass].status_show(Me, "", False)
+        cEinstellungen.status_show(Me, "", False)
 
         Try
 
@@ -47,7 +47,7 @@ Public Class Einstellungen_eventlog_suppress
 
             If IsNothing(cMe) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
-                [myClass].status_show(Me, description, True)
+                cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
                 Dim eventcode As String = textbox_nz(cMe, "")
@@ -57,7 +57,7 @@ Public Class Einstellungen_eventlog_suppress
 
                 If IsNothing(cMe) Then
                     description = "Das Feld '" & feldname & "' wurde nicht gefunden."
-                    [myClass].status_show(Me, description, True)
+                    cEinstellungen.status_show(Me, description, True)
                     Exit Sub
                 Else
                     feldinhalt = textbox_nz(cMe, "")
@@ -70,7 +70,7 @@ Public Class Einstellungen_eventlog_suppress
                     ' does not count for "4720".
                     If Not (eventcode <> "" And InStr(";" & vAudit_AD_EventsIDs, ";" & eventcode & ";") > 0) Then
                         description = "Es wurde keine Source eingegeben."
-                        [myClass].status_show(Me, description, True)
+                        cEinstellungen.status_show(Me, description, True)
                         cMe.Focus()
                         Exit Sub
                     End If
@@ -82,7 +82,7 @@ Public Class Einstellungen_eventlog_suppress
 
             If IsNothing(cMe) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
-                [myClass].status_show(Me, description, True)
+                cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
                 feldinhalt = textbox_nz(cMe, "")
@@ -92,7 +92,7 @@ Public Class Einstellungen_eventlog_suppress
                 ' Pasted text skips the KeyPress filter, so the event ID is checked here again.
                 If Not IsNumeric(feldinhalt) Then
                     description = "EventID ist nicht numerisch."
-                    [myClass].status_show(Me, description, True)
+                    cEinstellungen.status_show(Me, description, True)
                     cMe.Focus()
                     Exit Sub
                 End If
@@ -107,7 +107,7 @@ Public Class Einstellungen_eventlog_suppress
 
             If IsNothing(cMe) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
-                [myClass].status_show(Me, description, True)
+                cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
                 feldinhalt = textbox_nz(cMe, "")
@@ -117,7 +117,7 @@ Public Class Einstellungen_eventlog_suppress
             ' its description text is shown.
             If Trim(feldinhalt) <> "" Then
                 If Not suppress_time_check(feldinhalt, von, bis, description) Then
-                    [myClass].status_show(Me, description, True)
+                    cEinstellungen.status_show(Me, description, True)
                     cMe.Focus()
                     Exit Sub
                 End If
@@ -139,7 +139,7 @@ Public Class Einstellungen_eventlog_suppress
                 error_description = ""
                 db_execute(sqlins, False)
                 If error_description <> "" Then
-                    [myClass].status_show(Me, error_description, True)
+                    cEinstellungen.status_show(Me, error_description, True)
                     Exit Sub
                 End If
                 ID.Text = rec_id
@@ -153,7 +153,7 @@ Public Class Einstellungen_eventlog_suppress
             ' cleared by db_to_dt.
             If error_description <> "" Then
                 description = "Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ")."
-                [myClass].status_show(Me, description, True)
+                cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             End If
 
@@ -161,7 +161,7 @@ Public Class Einstellungen_eventlog_suppress
             Dim felder = "Typ;WindowsAuthentication;Port"
             Dim errortext = ""
             If Not dt_save(Me, dt, -1, felder, False, "Speichern", errortext) Then
-                [myClass].status_show(Me, errortext, True)
+                cEinstellungen.status_show(Me, errortext, True)
                 Exit Sub
             End If
 
@@ -169,19 +169,19 @@ Public Class Einstellungen_eventlog_suppress
             'Hier muss darauf geachtet werden, dass der Primärekey für die Bedingung ausgelassen wird.
             If Not dt_to_db(dt, tblname, "ID") Then
                 ' This shows whatever error text dt_to_db left in error_description.
-                [myClass].status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
                 Exit Sub
             End If
 
-            [myClass].status_show(Me, "Eintrag wurde gespeichert.", False)
-            Call [myClass].status_ausblenden(Me, 1)
+            cEinstellungen.status_show(Me, "Eintrag wurde gespeichert.", False)
+            Call cEinstellungen.status_ausblenden(Me, 1)
 
-            [myClass].eventlog_supress_datagridview_view(rec_id)
+            cEinstellungen.eventlog_supress_datagridview_view(rec_id)
 
             Me.Close()
         Catch ex As Exception
             description = Err.Description
-            [myClass].status_show(Me, description, True)
+            cEinstellungen.status_show(Me, description, True)
         End Try
     End Sub
 

@@ -3,10 +3,10 @@ Imports System.Management
 Public Class Einstellungen_server
     Private Sub save_btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles save_btn.Click
         Dim call_status As String
-        Dim my_class As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         Dim my_control As Control
 
-        my_class.status_show(Me, "", False)
+        cEinstellungen.status_show(Me, "", False)
 
         Try
             Dim control_name As String = "Server_name"
@@ -14,13 +14,13 @@ Public Class Einstellungen_server
 
             If IsNothing(my_control) = True Then
                 call_status = "Das Feld '" & control_name & "' wurde nicht gefunden."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 Exit Sub
             End If
 
             If CStr(Class_h_form_controls.textbox_nz(my_control, "")) = "" Then
                 call_status = "Es wurde kein Server eingegeben."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 my_control.Focus()
                 Exit Sub
             End If
@@ -33,7 +33,7 @@ Public Class Einstellungen_server
                 And logfile_system.Checked = False) Then
 
                 call_status = "Es wurde kein Eventlog gewählt."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 my_control.Focus()
                 Exit Sub
             End If
@@ -58,12 +58,12 @@ Public Class Einstellungen_server
             ' cleared before each call.
             If error_description <> "" Then
                 call_status = "Beim Zugriff auf die Tabelle '" & tabname & "' ist ein Fehler aufgetreten (" & error_description & ")."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 Exit Sub
             End If
             If my_datatable.Rows.Count > 0 Then
                 call_status = "Es gibt bereits einen Eintrag mit dem Servernamen '" & Server_name.Text & "'."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 Server_name.Focus()
                 Exit Sub
             End If
@@ -81,7 +81,7 @@ Public Class Einstellungen_server
                 error_description = ""
                 db_execute(sqltext, False)
                 If error_description <> "" Then
-                    my_class.status_show(Me, error_description, True)
+                    cEinstellungen.status_show(Me, error_description, True)
                     Exit Sub
                 End If
                 ID.Text = id_akt
@@ -92,7 +92,7 @@ Public Class Einstellungen_server
 
             If error_description <> "" Then
                 call_status = "Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ")."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 Exit Sub
             End If
 
@@ -106,25 +106,25 @@ Public Class Einstellungen_server
                                             & "Port"
 
             If Class_h_Form.dt_save(Me, my_datatable, -1, no_save_fields, False, "Speichern", error_string) = False Then
-                my_class.status_show(Me, error_string, True)
+                cEinstellungen.status_show(Me, error_string, True)
                 Exit Sub
             End If
 
             'Angepassten Datensatz in DB speichern
             If dt_to_db(my_datatable, tabname, "ID") = False Then
-                my_class.status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
                 Exit Sub
             End If
 
             'MEldung ausgeben wenn alles abgespeichert ist
-            my_class.status_show(Me, "Eintrag wurde gespeichert.", False)
-            my_class.status_ausblenden(Me, 1)
-            my_class.server_datagridview_view(id_akt)
+            cEinstellungen.status_show(Me, "Eintrag wurde gespeichert.", False)
+            cEinstellungen.status_ausblenden(Me, 1)
+            cEinstellungen.server_datagridview_view(id_akt)
             Me.Close()
 
         Catch ex As Exception
             call_status = Err.Description
-            my_class.status_show(Me, call_status, True)
+            cEinstellungen.status_show(Me, call_status, True)
         End Try
     End Sub
 
@@ -165,7 +165,7 @@ Public Class Einstellungen_server
     End Sub
 
     Private Sub delete_btn_Click(sender As System.Object, e As System.EventArgs) Handles delete_btn.Click
-        Dim my_class As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
 
         ' DefaultButton2 makes "No" the default, so pressing Enter does not delete.
         If MsgBox("Soll der Eintrag gelöscht werden?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Eintrag löschen") = MsgBoxResult.No Then Exit Sub
@@ -184,17 +184,17 @@ Public Class Einstellungen_server
             db_execute(sqltext, False)
 
             If error_description <> "" Then
-                my_class.status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
                 Exit Sub
             End If
 
-            my_class.status_show(Me, "Eintrag wurde gelöscht.", False)
-            my_class.status_ausblenden(Me, 1)
-            my_class.server_datagridview_view(0)
+            cEinstellungen.status_show(Me, "Eintrag wurde gelöscht.", False)
+            cEinstellungen.status_ausblenden(Me, 1)
+            cEinstellungen.server_datagridview_view(0)
             Me.Close()
 
         Catch ex As Exception
-            my_class.status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
         End Try
     End Sub
 
@@ -214,9 +214,9 @@ Public Class Einstellungen_server
         Dim servername As String
         Dim my_control As Control
         Dim my_string As String = ""
-        Dim my_class As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
 
-        my_class.status_show(Me, "", False)
+        cEinstellungen.status_show(Me, "", False)
 
         Try
             Dim control_name As String = "Server_name"
@@ -224,7 +224,7 @@ Public Class Einstellungen_server
 
             If IsNothing(my_control) = True Then
                 my_string = "Das Feld '" & control_name & "' wurde nicht gefunden."
-                my_class.status_show(Me, my_string, True)
+                cEinstellungen.status_show(Me, my_string, True)
                 Exit Sub
             End If
 
@@ -232,7 +232,7 @@ Public Class Einstellungen_server
 
             If servername = "" Then
                 my_string = "Es wurde kein Server eingegeben."
-                my_class.status_show(Me, my_string, True)
+                cEinstellungen.status_show(Me, my_string, True)
                 my_control.Focus()
                 Exit Sub
             End If
@@ -253,7 +253,7 @@ Public Class Einstellungen_server
             ' wmi_connect returns Nothing on failure and leaves the reason in error_description.
             If IsNothing(ManagementScope) = True Then
                 call_status = "WMI-Zugriff Fehler (" & error_description & ")."
-                my_class.status_show(Me, call_status, True)
+                cEinstellungen.status_show(Me, call_status, True)
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
@@ -270,7 +270,7 @@ Public Class Einstellungen_server
                         my_string = my_string & " Service Pack " & ManagementObject.GetPropertyValue("ServicePackMajorVersion")
                     End If
 
-                    my_class.status_show(Me, "WMI-Zugriff OK." & vbCrLf & my_string, False)
+                    cEinstellungen.status_show(Me, "WMI-Zugriff OK." & vbCrLf & my_string, False)
                 Catch ex As Exception
                 End Try
             Next
@@ -279,7 +279,7 @@ Public Class Einstellungen_server
             ' The cursor is reset before the message box so the user is not shown a wait cursor
             ' while deciding.
             If MsgBox("Soll auch der Eventlog-Zugriff getestet werden?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "WMI Zugriff") = MsgBoxResult.No Then
-                my_class.status_ausblenden(Me, 3)
+                cEinstellungen.status_ausblenden(Me, 3)
                 Exit Sub
             End If
 
@@ -299,17 +299,17 @@ Public Class Einstellungen_server
                 Dim retval As Integer = ManagementObjectCollection.Count
 
                 Me.Cursor = Cursors.Default
-                my_class.status_show(Me, "WMI-Zugriff OK (Eventlog)." & vbCrLf & my_string, False)
-                my_class.status_ausblenden(Me, 3)
+                cEinstellungen.status_show(Me, "WMI-Zugriff OK (Eventlog)." & vbCrLf & my_string, False)
+                cEinstellungen.status_ausblenden(Me, 3)
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
-                my_class.status_show(Me, "WMI-Zugriff Fehler (Eventlog)." & vbCrLf & Err.Description, True)
+                cEinstellungen.status_show(Me, "WMI-Zugriff Fehler (Eventlog)." & vbCrLf & Err.Description, True)
             End Try
 
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
-            my_class.status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
             Me.Cursor = Cursors.Default
         End Try
 
@@ -318,8 +318,8 @@ Public Class Einstellungen_server
     Private Sub logfile_all_CheckedChanged(sender As Object, e As EventArgs) Handles logfile_all.CheckedChanged
         ' Reacts only when the user changes the box, not when code sets Checked.
         If logfile_all.Focused = True Then
-            Dim my_class As New Class_einstellungen
-            my_class.server_view()
+            Dim cEinstellungen As New Class_einstellungen
+            cEinstellungen.server_view()
         End If
     End Sub
 End Class

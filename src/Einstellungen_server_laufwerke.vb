@@ -13,9 +13,9 @@ Public Class Einstellungen_server_laufwerke
     Private Sub save_btn_Click(sender As Object, e As EventArgs) Handles save_btn.Click
         Dim txt As String
         Dim f As Control
-        Dim funk As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
 
-        funk.status_show(Me, "", False)
+        cEinstellungen.status_show(Me, "", False)
 
         Try
             Dim eigenschaft_name As String
@@ -24,14 +24,14 @@ Public Class Einstellungen_server_laufwerke
                 f = control_get_by_name(Me, eigenschaft_name)
                 If IsNothing(f) Then
                     txt = "Das Feld '" & eigenschaft_name & "' wurde nicht gefunden."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
 
                     GoTo Exit_
                 End If
                 txt = textbox_nz(f, "")
                 If txt = "" Then
                     txt = "Es wurde kein UNC-Pfad (\\servername\freigabe$) eingegeben."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
                     f.Focus()
 
                     GoTo Exit_
@@ -41,14 +41,14 @@ Public Class Einstellungen_server_laufwerke
                 f = control_get_by_name(Me, eigenschaft_name)
                 If IsNothing(f) Then
                     txt = "Das Feld '" & eigenschaft_name & "' wurde nicht gefunden."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
 
                     GoTo Exit_
                 End If
                 txt = textbox_nz(f, "")
                 If txt = "" Then
                     txt = "Es wurde kein Server eingegeben."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
                     f.Focus()
 
                     GoTo Exit_
@@ -58,14 +58,14 @@ Public Class Einstellungen_server_laufwerke
                 f = control_get_by_name(Me, eigenschaft_name)
                 If IsNothing(f) Then
                     txt = "Das Feld '" & eigenschaft_name & "' wurde nicht gefunden."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
 
                     GoTo Exit_
                 End If
                 txt = textbox_nz(f, "")
                 If txt = "" Then
                     txt = "Es wurde kein Laufwerk eingegeben."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
                     f.Focus()
 
                     GoTo Exit_
@@ -73,14 +73,14 @@ Public Class Einstellungen_server_laufwerke
                 ' The drive must be exactly two characters with ':' last, as in "C:".
                 If Len(txt) <> 2 Then
                     txt = "Das eingegebene Laufwerk ist ungültig (gültig zB C:)."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
                     f.Focus()
 
                     GoTo Exit_
                 End If
                 If Microsoft.VisualBasic.Right(txt, 1) <> ":" Then
                     txt = "Das eingegebene Laufwerk ist ungültig (gültig zB C:)."
-                    funk.status_show(Me, txt, True)
+                    cEinstellungen.status_show(Me, txt, True)
                     f.Focus()
 
                     GoTo Exit_
@@ -91,14 +91,14 @@ Public Class Einstellungen_server_laufwerke
             f = control_get_by_name(Me, eigenschaft_name)
             If IsNothing(f) Then
                 txt = "Das Feld '" & eigenschaft_name & "' wurde nicht gefunden."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
 
                 GoTo Exit_
             End If
             txt = textbox_nz(f, "")
             If txt = "" Then
                 txt = "Es wurde kein Wert für den freien Speicherplatz eingegeben."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
                 f.Focus()
 
                 GoTo Exit_
@@ -121,13 +121,13 @@ Public Class Einstellungen_server_laufwerke
             t = db_to_dt("select * from " & tabelle_server_laufwerke & " where UNC_Pfad = '" & Replace(UNC_Pfad.Text, "'", "''") & "' AND id <>" & id_server_laufwerke, False, "")
             If error_description <> "" Then
                 txt = "Beim Zugriff auf die Tabelle '" & tabelle_server_laufwerke & "' ist ein Fehler aufgetreten (" & error_description & ")."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
 
                 GoTo Exit_
             End If
             If t.Rows.Count > 0 Then
                 txt = "Es gibt bereits einen Eintrag mit dem UNC-Pfad '" & UNC_Pfad.Text & "'."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
                 UNC_Pfad.Focus()
 
                 GoTo Exit_
@@ -144,7 +144,7 @@ Public Class Einstellungen_server_laufwerke
                 error_description = ""
                 db_execute(sql, False)
                 If error_description <> "" Then
-                    funk.status_show(Me, error_description, True)
+                    cEinstellungen.status_show(Me, error_description, True)
 
                     GoTo Exit_
                 End If
@@ -155,7 +155,7 @@ Public Class Einstellungen_server_laufwerke
             t = db_to_dt("select * from " & tabelle_server_laufwerke & " where id =" & id_server_laufwerke, False, "")
             If error_description <> "" Then
                 txt = "Beim Laden des Eintrags ist ein Fehler aufgetreten (" & error_description & ")."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
 
                 GoTo Exit_
             End If
@@ -165,7 +165,7 @@ Public Class Einstellungen_server_laufwerke
             Dim msg As String = ""
             ' On failure, msg holds the text to show.
             If dt_save(Me, t, -1, change_eigenschaft, False, "Speichern", msg) = False Then
-                funk.status_show(Me, msg, True)
+                cEinstellungen.status_show(Me, msg, True)
 
                 GoTo Exit_
             End If
@@ -181,23 +181,23 @@ Public Class Einstellungen_server_laufwerke
 
             ' The row is written back keyed on "ID".
             If dt_to_db(t, tabelle_server_laufwerke, "ID") = False Then
-                funk.status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
 
                 GoTo Exit_
             End If
 
-            funk.status_show(Me, "Eintrag wurde gespeichert.", False)
-            funk.status_ausblenden(Me, 1)
+            cEinstellungen.status_show(Me, "Eintrag wurde gespeichert.", False)
+            cEinstellungen.status_ausblenden(Me, 1)
 
             'laufwerkstabelle neu laden
-            funk.server_laufwerke_datagridview_view(id_server_laufwerke)
+            cEinstellungen.server_laufwerke_datagridview_view(id_server_laufwerke)
 
             ' The dialog closes only after the grid has been reloaded with the saved ID.
             Me.Close()
 
         Catch ex As Exception
             txt = Err.Description
-            funk.status_show(Me, txt, True)
+            cEinstellungen.status_show(Me, txt, True)
         End Try
 
 Exit_:
@@ -237,7 +237,7 @@ Exit_:
     End Sub
 
     Private Sub delete_btn_Click(sender As Object, e As EventArgs) Handles delete_btn.Click
-        Dim funk As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         ' DefaultButton2 makes "No" the default, so pressing Enter does not delete.
         If MsgBox("Soll der Eintrag gelöscht werden?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Eintrag löschen") = MsgBoxResult.No Then GoTo Exit_
 
@@ -250,21 +250,21 @@ Exit_:
             error_description = ""
             db_execute("delete * from " & tabelle_server_laufwerke & " where id = " & id_server_laufwerke, False)
             If error_description <> "" Then
-                funk.status_show(Me, error_description, True)
+                cEinstellungen.status_show(Me, error_description, True)
 
                 GoTo Exit_
             End If
 
-            funk.status_show(Me, "Eintrag wurde gelöscht.", False)
-            funk.status_ausblenden(Me, 1)
+            cEinstellungen.status_show(Me, "Eintrag wurde gelöscht.", False)
+            cEinstellungen.status_ausblenden(Me, 1)
 
             'laufwerkstabelle neu laden
-            funk.server_laufwerke_datagridview_view(0)
+            cEinstellungen.server_laufwerke_datagridview_view(0)
 
             Me.Close()
 
         Catch ex As Exception
-            funk.status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
         End Try
 Exit_:
     End Sub
@@ -295,8 +295,8 @@ Exit_:
     Private Sub laufwerk_btn_Click(sender As Object, e As EventArgs) Handles laufwerk_btn.Click
         Dim txt As String = ""
         Dim f As Control
-        Dim funk As New Class_einstellungen
-        funk.status_show(Me, "", False)
+        Dim cEinstellungen As New Class_einstellungen
+        cEinstellungen.status_show(Me, "", False)
 
         Try
             'eingegebenen server testen
@@ -304,14 +304,14 @@ Exit_:
             f = control_get_by_name(Me, eigenschaft_name)
             If IsNothing(f) Then
                 txt = "Das Feld '" & eigenschaft_name & "' wurde nicht gefunden."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
 
                 GoTo Exit_
             End If
             Dim servername As String = textbox_nz(f, "")
             If servername = "" Then
                 txt = "Es wurde kein Server eingegeben."
-                funk.status_show(Me, txt, True)
+                cEinstellungen.status_show(Me, txt, True)
                 f.Focus()
 
                 GoTo Exit_
@@ -321,7 +321,7 @@ Exit_:
             error_description = ""
             Dim scope As Management.ManagementScope = wmi_connect(servername)
             If IsNothing(scope) Then
-                funk.status_show(Me, "WMI-Zugriff Fehler (" & error_description & ").", True)
+                cEinstellungen.status_show(Me, "WMI-Zugriff Fehler (" & error_description & ").", True)
                 GoTo Exit_
             End If
 
@@ -354,7 +354,7 @@ Exit_:
                     dt.Rows.Add(row)
                 Next
             Catch ex As Exception
-                funk.status_show(Me, "WMI-Zugriff Fehler." & vbNewLine & Err.Description, True)
+                cEinstellungen.status_show(Me, "WMI-Zugriff Fehler." & vbNewLine & Err.Description, True)
                 GoTo Exit_
             End Try
 
@@ -385,7 +385,7 @@ Exit_:
             f_Einstellungen_server_laufwerke_list.Show()
 
         Catch ex As Exception
-            funk.status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
 
         End Try
 
@@ -393,22 +393,22 @@ Exit_:
     End Sub
 
     Private Sub unc_rb_CheckedChanged(sender As Object, e As EventArgs) Handles UncRadioButton.CheckedChanged
-        Dim funk As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         ' Only the focused radio button reacts. Checked set from code is ignored, and of the pair
         ' that flips on one click only the clicked one refreshes the view, so it runs once.
         If Not UncRadioButton.Focused Then GoTo Exit_
 
-        funk.server_laufwerke_view()
+        cEinstellungen.server_laufwerke_view()
         GoTo Exit_
 
 Exit_:
     End Sub
 
     Private Sub laufwerk_rb_CheckedChanged(sender As Object, e As EventArgs) Handles laufwerk_rb.CheckedChanged
-        Dim funk As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         If Not laufwerk_rb.Focused Then GoTo Exit_
 
-        funk.server_laufwerke_view()
+        cEinstellungen.server_laufwerke_view()
         GoTo Exit_
 
 Exit_:

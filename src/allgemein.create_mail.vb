@@ -10,7 +10,7 @@ Partial Module allgemein
 
         Dim errors As Boolean
         Dim datarow As DataRow
-        Dim o_ss As New Class_ServerStatus
+        Dim cServerStatus As New Class_ServerStatus
         Dim dv_temp As New DataView
         Dim server As String
 
@@ -301,7 +301,7 @@ Partial Module allgemein
                             End If
                         End If
                     Catch ex As Exception
-                        o_ss.status_fehler_show(Err.Description, True)
+                        cServerStatus.status_fehler_show(Err.Description, True)
                         MiscHelpers.h_write_log_text(" create_mail(), list suppressed: " & Err.Description)
                     End Try
                 Next
@@ -673,7 +673,7 @@ Partial Module allgemein
                         End If
                     End If
                 Catch ex As Exception
-                    o_ss.status_fehler_show(Err.Description, True)
+                    cServerStatus.status_fehler_show(Err.Description, True)
                     MiscHelpers.h_write_log_text(" create_mail(), list suppressed: " & Err.Description)
                 End Try
             Next
@@ -836,11 +836,11 @@ Partial Module allgemein
                         fsLog.Close()
 
                     Catch EX As Exception
-                        o_ss.status_fehler_show(EX.Message, True)
+                        cServerStatus.status_fehler_show(EX.Message, True)
                         MiscHelpers.h_write_log_text(" create_mail(): " & EX.Message & " / " & file_name)
                     End Try
                 Catch EX As Exception
-                    o_ss.status_fehler_show(EX.Message, True)
+                    cServerStatus.status_fehler_show(EX.Message, True)
                     MiscHelpers.h_write_log_text(" create_mail(): " & EX.Message & " / " & file_name)
                 End Try
             End If
@@ -859,13 +859,13 @@ Partial Module allgemein
                 ' send_mail_smtp reports failure through its return value. The reason is then read
                 ' from Class_h.error_description.
                 If Not send_mail_smtp("", "", "", "", mail_subject_info, True, mail_html, errors) Then
-                    o_ss.status_fehler_show(Class_h.error_description, True)
+                    cServerStatus.status_fehler_show(Class_h.error_description, True)
                 End If
             End If
         Catch EX As Exception
             ' An exception not caught by an inner block ends the run here. If it happens before
             ' the file or mail step, that output is not produced.
-            o_ss.status_fehler_show(Err.Description, True)
+            cServerStatus.status_fehler_show(Err.Description, True)
             MiscHelpers.h_write_log_text(" create_mail(): " & Err.Description)
         End Try
 

@@ -128,7 +128,7 @@ Partial Module allgemein
 
                 Next
 
-                Dim zclass As New Class_ServerStatus
+                Dim cServerStatus As New Class_ServerStatus
                 Dim last_data As String = ""
                 Dim imNewSet As Boolean = False
                 Dim newUser As String = ""
@@ -154,8 +154,8 @@ Partial Module allgemein
 
 
                             Dim logonID = item.GetPropertyValue("LogonId")
-                            Dim LogonText As String = zclass.logontype_to_text(item.GetPropertyValue("LogonType"))
-                            Dim Startzeit As Date = zclass.wmidate_to_date(item.GetPropertyValue("StartTime"))
+                            Dim LogonText As String = cServerStatus.logontype_to_text(item.GetPropertyValue("LogonType"))
+                            Dim Startzeit As Date = cServerStatus.wmidate_to_date(item.GetPropertyValue("StartTime"))
                             Dim Zeitpunkt = Format(Startzeit, "dd.MM.yyyy HH:mm:ss")
 
                             Dim count As Integer = 0

@@ -323,7 +323,7 @@ Partial Module allgemein
     ''' dt_eventlog. Unlike einlesen_eventlog, a failure here leaves "nicht_erreicht" unchanged.
     ''' </summary>
     Public Sub einlesen_eventlog_security(ByVal xpc As String, ByVal xrow As Integer, ByVal xlogfile As String)
-        Dim class_status As New Class_ServerStatus
+        Dim cServerStatus As New Class_ServerStatus
         Dim tmp_row As DataRow
         tmp_row = dt_server.Rows(xrow)
         Try
@@ -344,7 +344,7 @@ Partial Module allgemein
                     tmp_eventlog = objEvent.message
                     ' Here the message is stored already cleaned of CR and tab, so messages from
                     ' the two reading paths differ in form.
-                    tmp_eventlog = class_status.replace_cr_tab(tmp_eventlog)
+                    tmp_eventlog = cServerStatus.replace_cr_tab(tmp_eventlog)
                     dbrow.Item("message") = tmp_eventlog
                     dbrow.Item("computername") = objEvent.computername
                     dbrow.Item("eventcode") = objEvent.Eventcode

@@ -3,7 +3,7 @@ Partial Module allgemein
     ' Form object refers to starting form 
     Public Sub einlesen_eventlog_AD(ByVal xpc As String, ByVal xrow As Integer, ByVal xlogfile As String)
 
-        Dim cl As New Class_ServerStatus
+        Dim cServerStatus As New Class_ServerStatus
         Dim dr1 As DataRow
         Dim colItems As Object 'SWbemObjectSet'
         Dim objWmiService As Object    'SWbemObjectEx = GetObject()
@@ -60,7 +60,7 @@ Partial Module allgemein
 
                     Dim message As String
                     message = objItem.message
-                    message = cl.replace_cr_tab(message)
+                    message = cServerStatus.replace_cr_tab(message)
                     dr1("message") = message
                     dr1("computername") = objItem.computername
                     dr1("eventcode") = objItem.Eventcode

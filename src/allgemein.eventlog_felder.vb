@@ -59,8 +59,8 @@ Partial Module allgemein
             If UserName = "-" Then
                 UserName = einlesen_eventlog_AD_SID(xmessage, xeventcode)
             End If
-            Dim objClass_ServerStatus As New Class_ServerStatus
-            UserName = objClass_ServerStatus.SID_replace(UserName, False)
+            Dim cServerStatus As New Class_ServerStatus
+            UserName = cServerStatus.SID_replace(UserName, False)
 
             einlesen_eventlog_AD_username = UserName
         Catch ex As Exception
@@ -108,8 +108,8 @@ Partial Module allgemein
                 End If
             End If
 
-            Dim objClass_ServerStatus As New Class_ServerStatus
-            SID = objClass_ServerStatus.SID_replace(SID, True)
+            Dim cServerStatus As New Class_ServerStatus
+            SID = cServerStatus.SID_replace(SID, True)
 
             einlesen_eventlog_AD_SID = SID
         Catch ex As Exception
@@ -152,8 +152,8 @@ Partial Module allgemein
                 End If
             End If
 
-            Dim objClass_ServerStatus As New Class_ServerStatus
-            DN = objClass_ServerStatus.GUID_replace(DN, True)
+            Dim cServerStatus As New Class_ServerStatus
+            DN = cServerStatus.GUID_replace(DN, True)
 
             einlesen_eventlog_AD_DN = DN
         Catch ex As Exception

@@ -11,7 +11,7 @@ Public Class einstellungen
         Dim mail_testmodus As Boolean = False
         Dim mailaddress As String = ""
 
-        Dim einstellungen_klasse As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
 
         If Len(SMTP_from.Text) > 0 Then mailaddress = SMTP_from.Text
 
@@ -34,14 +34,14 @@ Public Class einstellungen
                     ctl = Class_h_form_controls.control_get_by_name(Me, s)
                     If IsNothing(ctl) Then
                         strmsg = "Das Feld '" & s & "' wurde nicht gefunden."
-                        einstellungen_klasse.status_show(Me, strmsg, True)
+                        cEinstellungen.status_show(Me, strmsg, True)
                         ctl.Focus()
                         Exit Sub
                     Else
                         wert = Class_h_form_controls.textbox_nz(ctl, "")
                         If wert = "" Then
                             strmsg = "Es wurde kein SMTP-Server eingegeben."
-                            einstellungen_klasse.status_show(Me, strmsg, True)
+                            cEinstellungen.status_show(Me, strmsg, True)
                             ctl.Focus()
                             Exit Sub
                         End If
@@ -51,7 +51,7 @@ Public Class einstellungen
                     ctl = Class_h_form_controls.control_get_by_name(Me, s)
                     If IsNothing(ctl) Then
                         strmsg = "Das Feld '" & s & "' wurde nicht gefunden."
-                        einstellungen_klasse.status_show(Me, strmsg, True)
+                        cEinstellungen.status_show(Me, strmsg, True)
                         ctl.Focus()
                         Exit Sub
                     Else
@@ -63,7 +63,7 @@ Public Class einstellungen
                             Dim i As Integer = CType(wert, Integer)
                         Catch ex As Exception
                             strmsg = "Das Port ist ungültig."
-                            einstellungen_klasse.status_show(Me, strmsg, True)
+                            cEinstellungen.status_show(Me, strmsg, True)
                             ctl.Focus()
                             Exit Sub
                         End Try
@@ -74,7 +74,7 @@ Public Class einstellungen
                     wert = Class_h_form_controls.textbox_nz(ctl, "")
                     If wert = "" Then
                         strmsg = "Es wurde kein Absender (SMTP from) eingegeben."
-                        einstellungen_klasse.status_show(Me, strmsg, True)
+                        cEinstellungen.status_show(Me, strmsg, True)
                         ctl.Focus()
                         Exit Sub
                     End If
@@ -83,7 +83,7 @@ Public Class einstellungen
                     wert = Class_h_form_controls.textbox_nz(ctl, "")
                     If wert = "" Then
                         strmsg = "Es wurde kein Empfänger (SMTP to) eingegeben."
-                        einstellungen_klasse.status_show(Me, strmsg, True)
+                        cEinstellungen.status_show(Me, strmsg, True)
                         ctl.Focus()
                         Exit Sub
                     End If
@@ -98,7 +98,7 @@ Public Class einstellungen
             ctl = Class_h_form_controls.control_get_by_name(Me, s)
             If IsNothing(ctl) Then
                 strmsg = "Das Feld '" & s & "' wurde nicht gefunden."
-                einstellungen_klasse.status_show(Me, strmsg, True)
+                cEinstellungen.status_show(Me, strmsg, True)
                 ctl.Focus()
                 Exit Sub
             Else
@@ -111,7 +111,7 @@ Public Class einstellungen
                     End If
                 Catch ex As Exception
                     strmsg = "Die maximale Anzahl der Events ist ungültig."
-                    einstellungen_klasse.status_show(Me, strmsg, True)
+                    cEinstellungen.status_show(Me, strmsg, True)
                     ctl.Focus()
                     Exit Sub
                 End Try
@@ -125,24 +125,24 @@ Public Class einstellungen
             ' The form values are copied into dt_einstellungen first, and then dt_to_db writes
             ' them to the table. On failure, insert_set_where carries the message that is shown.
             If Not Class_h_Form.dt_save(allgemein.f_einstellungen, allgemein.dt_einstellungen, -1, "version", False, "Einstellungen", insert_set_where) Then
-                einstellungen_klasse.status_show(Me, insert_set_where, True)
+                cEinstellungen.status_show(Me, insert_set_where, True)
                 Exit Sub
             End If
 
             ' Rows are matched on the "version" column. Failure text is read from
             ' Class_h.error_description.
             If Not class_h_db.dt_to_db(allgemein.dt_einstellungen, "einstellungen", "version") Then
-                einstellungen_klasse.status_show(Me, Class_h.error_description, True)
+                cEinstellungen.status_show(Me, Class_h.error_description, True)
                 Exit Sub
             End If
 
-            einstellungen_klasse.status_show(Me, "Einstellungen wurden gespeichert.", False)
-            einstellungen_klasse.status_ausblenden(Me, 4)
+            cEinstellungen.status_show(Me, "Einstellungen wurden gespeichert.", False)
+            cEinstellungen.status_ausblenden(Me, 4)
 
 
         Catch ex As Exception
             strmsg = Err.Description
-            einstellungen_klasse.status_show(Me, strmsg, True)
+            cEinstellungen.status_show(Me, strmsg, True)
         End Try
 
     End Sub
@@ -185,7 +185,7 @@ Public Class einstellungen
 
     Private Sub backups_datagridview_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles server_datagridview.CellContentClick
         Try
-            Dim backupsplaene_class As New Class_einstellungen
+            Dim cEinstellungen As New Class_einstellungen
             Dim zeile As Integer
             ' Clicks on header cells give RowIndex -1. The lookup then throws and the empty Catch
             ' ignores the click.
@@ -193,7 +193,7 @@ Public Class einstellungen
 
             Dim ID As Long = Me.server_datagridview.Item("ID", zeile).Value
             ' The row is passed 1-based. The new-entry buttons pass 0 for both ID and row.
-            backupsplaene_class.server_bearbeiten(ID, zeile + 1)
+            cEinstellungen.server_bearbeiten(ID, zeile + 1)
         Catch ex As Exception
         End Try
     End Sub
@@ -236,9 +236,9 @@ Public Class einstellungen
         Dim mail_cc As String = ""
         Dim smtp_betreff As String = ""
 
-        Dim einstellungen_klasse As New Class_einstellungen
+        Dim cEinstellungen As New Class_einstellungen
         ' Clears any earlier message before a new attempt.
-        einstellungen_klasse.status_show(Me, "", True)
+        cEinstellungen.status_show(Me, "", True)
 
 
         Try
@@ -279,7 +279,7 @@ Public Class einstellungen
                 ' In test mode the fixed test recipient must appear in To or CC, otherwise nothing
                 ' is sent. The test mail then goes to that recipient alone.
                 If InStr(mail_to, "recipient@maker.example") = 0 And InStr(mail_cc, "recipient@maker.example") = 0 Then
-                    einstellungen_klasse.status_show(Me, "Ungültiger Empfänger", True)
+                    cEinstellungen.status_show(Me, "Ungültiger Empfänger", True)
                     Exit Sub
                 End If
                 mail_to = "recipient@maker.example"
@@ -300,7 +300,7 @@ Public Class einstellungen
                 wert = Class_h_form_controls.textbox_nz(ctl, "")
                 If wert = "" Then
                     strmsg = "Es wurde kein SMTP-Server eingegeben."
-                    einstellungen_klasse.status_show(Me, strmsg, True)
+                    cEinstellungen.status_show(Me, strmsg, True)
                     ctl.Focus()
                     Exit Sub
                 Else
@@ -316,7 +316,7 @@ Public Class einstellungen
                     port = CType(wert, Integer)
                 Catch ex As Exception
                     strmsg = "Das Port ist ungültig."
-                    einstellungen_klasse.status_show(Me, strmsg, True)
+                    cEinstellungen.status_show(Me, strmsg, True)
                     ctl.Focus()
                     Exit Sub
                 End Try
@@ -331,7 +331,7 @@ Public Class einstellungen
                 wert = Class_h_form_controls.textbox_nz(ctl, "")
                 If wert = "" Then
                     strmsg = "Es wurde kein Absender (SMTP from) eingegeben."
-                    einstellungen_klasse.status_show(Me, strmsg, True)
+                    cEinstellungen.status_show(Me, strmsg, True)
                     ctl.Focus()
                     Exit Sub
                 Else
@@ -342,7 +342,7 @@ Public Class einstellungen
                 wert = Class_h_form_controls.textbox_nz(ctl, "")
                 If wert = "" Then
                     strmsg = "Es wurde kein Empfänger (SMTP to) eingegeben."
-                    einstellungen_klasse.status_show(Me, strmsg, True)
+                    cEinstellungen.status_show(Me, strmsg, True)
                     ctl.Focus()
                     Exit Sub
                 Else
@@ -364,14 +364,14 @@ Public Class einstellungen
             ' The port is passed as a string.
             If Not Class_h_internet.eMail_send(mail_from, "", mail_to, mail_cc, "", smtp_betreff & "Test", False, "Test von ServerStatus.exe", "", False, mail_server, CStr(port), ssl, smtp_user, smtp_pwd, "", "") Then
                 strmsg = Class_h.error_description
-                einstellungen_klasse.status_show(Me, strmsg, True)
+                cEinstellungen.status_show(Me, strmsg, True)
                 Exit Sub
             End If
 
-            einstellungen_klasse.status_show(Me, "Testmail wurde versendet.", False)
-            einstellungen_klasse.status_ausblenden(Me, 2)
+            cEinstellungen.status_show(Me, "Testmail wurde versendet.", False)
+            cEinstellungen.status_ausblenden(Me, 2)
         Catch ex As Exception
-            einstellungen_klasse.status_show(Me, Err.Description, True)
+            cEinstellungen.status_show(Me, Err.Description, True)
         End Try
     End Sub
 
@@ -391,20 +391,20 @@ Public Class einstellungen
 
 
     Private Sub server_new_btn_Click(sender As Object, e As EventArgs) Handles server_new_btn.Click
-        Dim einstellungen_klasse As New Class_einstellungen
-        einstellungen_klasse.server_bearbeiten(0, 0)
+        Dim cEinstellungen As New Class_einstellungen
+        cEinstellungen.server_bearbeiten(0, 0)
     End Sub
 
     Private Sub server_laufwerke_DataGridView_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles server_laufwerke_DataGridView.CellContentClick
         Try
-            Dim einstellungen_klasse As New Class_einstellungen
+            Dim cEinstellungen As New Class_einstellungen
             Dim zeile As Integer
             zeile = e.RowIndex
 
             ' Column index 1 is the hidden column bound to "ID". Moving or inserting grid columns
             ' changes which value is read here.
             Dim ID As Long = Me.server_laufwerke_DataGridView(1, zeile).Value
-            einstellungen_klasse.server_laufwerke_bearbeiten(ID, zeile + 1)
+            cEinstellungen.server_laufwerke_bearbeiten(ID, zeile + 1)
         Catch ex As Exception
         End Try
     End Sub
@@ -450,24 +450,24 @@ Public Class einstellungen
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim einstellungen_klasse As New Class_einstellungen
-        einstellungen_klasse.eventlog_suppress_bearbeiten(0, 0)
+        Dim cEinstellungen As New Class_einstellungen
+        cEinstellungen.eventlog_suppress_bearbeiten(0, 0)
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim einstellungen_klasse As New Class_einstellungen
-        einstellungen_klasse.server_laufwerke_bearbeiten(0, 0)
+        Dim cEinstellungen As New Class_einstellungen
+        cEinstellungen.server_laufwerke_bearbeiten(0, 0)
     End Sub
 
     Private Sub Eventlog_supress_DataGridView_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles Eventlog_supress_DataGridView.CellContentClick
         Try
-            Dim einstellungen_klasse As New Class_einstellungen
+            Dim cEinstellungen As New Class_einstellungen
             Dim zeile As Integer
             zeile = e.RowIndex
 
             ' Column index 1 is the hidden column bound to "ID". Column order must be kept.
             Dim ID As Long = Me.Eventlog_supress_DataGridView(1, zeile).Value
-            einstellungen_klasse.eventlog_suppress_bearbeiten(ID, zeile + 1)
+            cEinstellungen.eventlog_suppress_bearbeiten(ID, zeile + 1)
         Catch ex As Exception
         End Try
     End Sub
