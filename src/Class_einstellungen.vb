@@ -98,7 +98,7 @@ Public Class Class_einstellungen
     Sub server_laufwerke_view()
         Try
             With f_einstellungen_server_laufwerke
-                If .UncRadioButton.Checked Then
+                If .unc_rb.Checked Then
                     .UNC_Pfad.Enabled = True
                     .Server.Enabled = False
                     .Drive.Enabled = False
@@ -153,7 +153,7 @@ Public Class Class_einstellungen
                 If Len(.UNC_Pfad.Text) = 0 Then
                     .laufwerk_rb.Checked = True
                 Else
-                    .UncRadioButton.Checked = True
+                    .unc_rb.Checked = True
                 End If
             End With
         Else

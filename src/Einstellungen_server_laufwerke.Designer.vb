@@ -26,22 +26,22 @@ Partial Class Einstellungen_server_laufwerke
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Einstellungen_server_laufwerke))
         Me.status = New System.Windows.Forms.Label()
         Me.UNC_Pfad = New System.Windows.Forms.TextBox()
-        Me.EntryIdBox = New System.Windows.Forms.TextBox()
+        Me.ID = New System.Windows.Forms.TextBox()
         Me.Timer_status_ausblenden = New System.Windows.Forms.Timer(Me.components)
         Me.active = New System.Windows.Forms.CheckBox()
         Me.free_space_GB = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.delete_btn = New System.Windows.Forms.Button()
         Me.save_btn = New System.Windows.Forms.Button()
-        Me.TypeGroupBox = New System.Windows.Forms.GroupBox()
+        Me.Typ = New System.Windows.Forms.GroupBox()
         Me.laufwerk_btn = New System.Windows.Forms.Button()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Drive = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Server = New System.Windows.Forms.TextBox()
         Me.laufwerk_rb = New System.Windows.Forms.RadioButton()
-        Me.UncRadioButton = New System.Windows.Forms.RadioButton()
-        Me.TypeGroupBox.SuspendLayout()
+        Me.unc_rb = New System.Windows.Forms.RadioButton()
+        Me.Typ.SuspendLayout()
         Me.SuspendLayout()
         '
         'status
@@ -62,13 +62,13 @@ Partial Class Einstellungen_server_laufwerke
         Me.UNC_Pfad.Size = New System.Drawing.Size(132, 23)
         Me.UNC_Pfad.TabIndex = 3
         '
-        'EntryIdBox
+        'ID
         '
-        Me.EntryIdBox.Location = New System.Drawing.Point(8, 2)
-        Me.EntryIdBox.Name = "ID"
-        Me.EntryIdBox.Size = New System.Drawing.Size(19, 21)
-        Me.EntryIdBox.TabIndex = 34
-        Me.EntryIdBox.Visible = False
+        Me.ID.Location = New System.Drawing.Point(8, 2)
+        Me.ID.Name = "ID"
+        Me.ID.Size = New System.Drawing.Size(19, 21)
+        Me.ID.TabIndex = 34
+        Me.ID.Visible = False
         '
         'active
         '
@@ -126,21 +126,21 @@ Partial Class Einstellungen_server_laufwerke
         Me.save_btn.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.save_btn.UseVisualStyleBackColor = True
         '
-        'TypeGroupBox
+        'Typ
         '
-        Me.TypeGroupBox.Controls.Add(Me.laufwerk_btn)
-        Me.TypeGroupBox.Controls.Add(Me.Label3)
-        Me.TypeGroupBox.Controls.Add(Me.Drive)
-        Me.TypeGroupBox.Controls.Add(Me.Label2)
-        Me.TypeGroupBox.Controls.Add(Me.Server)
-        Me.TypeGroupBox.Controls.Add(Me.laufwerk_rb)
-        Me.TypeGroupBox.Controls.Add(Me.UncRadioButton)
-        Me.TypeGroupBox.Controls.Add(Me.UNC_Pfad)
-        Me.TypeGroupBox.Location = New System.Drawing.Point(16, 35)
-        Me.TypeGroupBox.Name = "Typ"
-        Me.TypeGroupBox.Size = New System.Drawing.Size(590, 121)
-        Me.TypeGroupBox.TabIndex = 1
-        Me.TypeGroupBox.TabStop = False
+        Me.Typ.Controls.Add(Me.laufwerk_btn)
+        Me.Typ.Controls.Add(Me.Label3)
+        Me.Typ.Controls.Add(Me.Drive)
+        Me.Typ.Controls.Add(Me.Label2)
+        Me.Typ.Controls.Add(Me.Server)
+        Me.Typ.Controls.Add(Me.laufwerk_rb)
+        Me.Typ.Controls.Add(Me.unc_rb)
+        Me.Typ.Controls.Add(Me.UNC_Pfad)
+        Me.Typ.Location = New System.Drawing.Point(16, 35)
+        Me.Typ.Name = "Typ"
+        Me.Typ.Size = New System.Drawing.Size(590, 121)
+        Me.Typ.TabIndex = 1
+        Me.Typ.TabStop = False
         '
         'laufwerk_btn
         '
@@ -197,28 +197,28 @@ Partial Class Einstellungen_server_laufwerke
         Me.laufwerk_rb.Text = "Laufwerk"
         Me.laufwerk_rb.UseVisualStyleBackColor = True
         '
-        'UncRadioButton
+        'unc_rb
         '
-        Me.UncRadioButton.AutoSize = True
-        Me.UncRadioButton.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.UncRadioButton.Location = New System.Drawing.Point(13, 19)
-        Me.UncRadioButton.Name = "unc_rb"
-        Me.UncRadioButton.Size = New System.Drawing.Size(80, 17)
-        Me.UncRadioButton.TabIndex = 2
-        Me.UncRadioButton.TabStop = True
-        Me.UncRadioButton.Text = "UNC-Pfad"
-        Me.UncRadioButton.UseVisualStyleBackColor = True
+        Me.unc_rb.AutoSize = True
+        Me.unc_rb.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.unc_rb.Location = New System.Drawing.Point(13, 19)
+        Me.unc_rb.Name = "unc_rb"
+        Me.unc_rb.Size = New System.Drawing.Size(80, 17)
+        Me.unc_rb.TabIndex = 2
+        Me.unc_rb.TabStop = True
+        Me.unc_rb.Text = "UNC-Pfad"
+        Me.unc_rb.UseVisualStyleBackColor = True
         '
         'Einstellungen_server_laufwerke
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(627, 281)
-        Me.Controls.Add(Me.TypeGroupBox)
+        Me.Controls.Add(Me.Typ)
         Me.Controls.Add(Me.free_space_GB)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.active)
-        Me.Controls.Add(Me.EntryIdBox)
+        Me.Controls.Add(Me.ID)
         Me.Controls.Add(Me.delete_btn)
         Me.Controls.Add(Me.status)
         Me.Controls.Add(Me.save_btn)
@@ -229,8 +229,8 @@ Partial Class Einstellungen_server_laufwerke
         Me.Name = "Einstellungen_server_laufwerke"
         Me.ShowInTaskbar = False
         Me.Text = "Einstellungen_backup"
-        Me.TypeGroupBox.ResumeLayout(False)
-        Me.TypeGroupBox.PerformLayout()
+        Me.Typ.ResumeLayout(False)
+        Me.Typ.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -239,14 +239,14 @@ Partial Class Einstellungen_server_laufwerke
     Friend WithEvents save_btn As Button
     Friend WithEvents UNC_Pfad As TextBox
     Friend WithEvents delete_btn As Button
-    Friend WithEvents EntryIdBox As TextBox
+    Friend WithEvents ID As TextBox
     Friend WithEvents Timer_status_ausblenden As Timer
     Friend WithEvents active As CheckBox
     Friend WithEvents free_space_GB As TextBox
     Friend WithEvents Label1 As Label
-    Friend WithEvents TypeGroupBox As GroupBox
+    Friend WithEvents Typ As GroupBox
     Friend WithEvents laufwerk_rb As RadioButton
-    Friend WithEvents UncRadioButton As RadioButton
+    Friend WithEvents unc_rb As RadioButton
     Friend WithEvents laufwerk_btn As Button
     Friend WithEvents Label3 As Label
     Friend WithEvents Drive As TextBox

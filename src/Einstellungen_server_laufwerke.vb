@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 ''' <summary>
-''' This dialog edits one row of server_laufwerke. The hidden EntryIdBox holds that row's ID, and an
+''' This dialog edits one row of server_laufwerke. The hidden ID box holds that row's ID, and an
 ''' empty box means a new entry.
 ''' </summary>
 Public Class Einstellungen_server_laufwerke
@@ -19,7 +19,7 @@ Public Class Einstellungen_server_laufwerke
 
         Try
             Dim eigenschaft_name As String
-            If UncRadioButton.Checked = True Then
+            If unc_rb.Checked = True Then
                 eigenschaft_name = "UNC_Pfad"
                 f = control_get_by_name(Me, eigenschaft_name)
                 If IsNothing(f) Then
@@ -107,8 +107,8 @@ Public Class Einstellungen_server_laufwerke
             ' 0 stands for a new entry. The value also goes into the duplicate query below as the
             ' row to exclude, so an entry never counts as its own duplicate.
             Dim id_server_laufwerke As Long = 0
-            If Len(EntryIdBox.Text) > 0 Then
-                id_server_laufwerke = CInt(EntryIdBox.Text)
+            If Len(ID.Text) > 0 Then
+                id_server_laufwerke = CInt(ID.Text)
             End If
 
             'unc_pfad schon vorhanden?
@@ -137,7 +137,7 @@ Public Class Einstellungen_server_laufwerke
             'neu anlegen
             If id_server_laufwerke = 0 Then
                 ' A new entry first gets a row holding only its ID. After that, new and existing
-                ' entries take the same load-change-save path. The ID goes into EntryIdBox, so a
+                ' entries take the same load-change-save path. The ID goes into the ID box, so a
                 ' save that fails below is retried on this row, not on another new one.
                 id_server_laufwerke = get_next_id(tabelle_server_laufwerke)
                 Dim sql As String = "INSERT INTO " & tabelle_server_laufwerke & " (ID) VALUES (" & id_server_laufwerke & ")"
@@ -148,7 +148,7 @@ Public Class Einstellungen_server_laufwerke
 
                     GoTo Exit_
                 End If
-                EntryIdBox.Text = id_server_laufwerke
+                ID.Text = id_server_laufwerke
             End If
 
             'zugriffsdaten ändern
@@ -172,7 +172,7 @@ Public Class Einstellungen_server_laufwerke
 
             ' This runs after dt_save and before dt_to_db, so these nulls are what gets written. A
             ' row keeps either a UNC path or a server/drive pair, never both.
-            If UncRadioButton.Checked Then
+            If unc_rb.Checked Then
                 t.Rows(0).Item("server") = DBNull.Value
                 t.Rows(0).Item("drive") = DBNull.Value
             Else
@@ -244,8 +244,8 @@ Exit_:
         Dim tabelle_server_laufwerke As String = "server_laufwerke"
         Try
             Dim id_server_laufwerke As Long = 0
-            If Len(EntryIdBox.Text) > 0 Then
-                id_server_laufwerke = CInt(EntryIdBox.Text)
+            If Len(ID.Text) > 0 Then
+                id_server_laufwerke = CInt(ID.Text)
             End If
             error_description = ""
             db_execute("delete * from " & tabelle_server_laufwerke & " where id = " & id_server_laufwerke, False)
@@ -392,11 +392,11 @@ Exit_:
 Exit_:
     End Sub
 
-    Private Sub unc_rb_CheckedChanged(sender As Object, e As EventArgs) Handles UncRadioButton.CheckedChanged
+    Private Sub unc_rb_CheckedChanged(sender As Object, e As EventArgs) Handles unc_rb.CheckedChanged
         Dim cEinstellungen As New Class_einstellungen
         ' Only the focused radio button reacts. Checked set from code is ignored, and of the pair
         ' that flips on one click only the clicked one refreshes the view, so it runs once.
-        If Not UncRadioButton.Focused Then GoTo Exit_
+        If Not unc_rb.Focused Then GoTo Exit_
 
         cEinstellungen.server_laufwerke_view()
         GoTo Exit_

@@ -125,7 +125,7 @@ Public Class DialogTests
                           ClickCell(grid, 0, Row(grid, "Drive", "D:"))
                           With f_einstellungen_server_laufwerke
                               log.Add(.Text & " " & .Server.Text & " " & .free_space_GB.Text)
-                              Tick(.UncRadioButton, True)
+                              Tick(.unc_rb, True)
                               log.Add(.UNC_Pfad.Enabled & " " & .Server.Enabled)
                               .UNC_Pfad.Text = "\\nas\sicherung"
                               .save_btn.PerformClick()
@@ -157,7 +157,7 @@ Public Class DialogTests
                           OpenSettings("TabPage3")
                           f_einstellungen.Button1.PerformClick()
                           With f_einstellungen_server_laufwerke
-                              .UncRadioButton.Checked = unc
+                              .unc_rb.Checked = unc
                               .UNC_Pfad.Text = path
                               .Server.Text = server
                               .Drive.Text = drive
