@@ -18,7 +18,7 @@ Public Class Einstellungen_server
                 Exit Sub
             End If
 
-            If CStr(Class_h_form_controls.textbox_nz(my_control, "")) = "" Then
+            If Class_h_form_controls.textbox_nz(my_control, "") = "" Then
                 call_status = "Es wurde kein Server eingegeben."
                 cEinstellungen.status_show(Me, call_status, True)
                 my_control.Focus()
@@ -198,7 +198,7 @@ Public Class Einstellungen_server
         End Try
     End Sub
 
-    Private Sub Einstellungen_backup_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub Einstellungen_server_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim Linien_farbe As New System.Drawing.Pen(Color.DarkGray, 1)
         Dim elements_zeichnen As Graphics = e.Graphics
 
@@ -244,30 +244,30 @@ Public Class Einstellungen_server
             'WMI-Verbindung testen
             error_description = ""
             Dim my_mos As System.Management.ManagementObjectSearcher
-            Dim ManagementScope As System.Management.ManagementScope
-            Dim ManagementObjectCollection As System.Management.ManagementObjectCollection
-            Dim ManagementObject As System.Management.ManagementObject
+            Dim scope As System.Management.ManagementScope
+            Dim moCollection As System.Management.ManagementObjectCollection
+            Dim mo As System.Management.ManagementObject
 
-            ManagementScope = wmi_connect(servername)
+            scope = wmi_connect(servername)
 
             ' wmi_connect returns Nothing on failure and leaves the reason in error_description.
-            If IsNothing(ManagementScope) = True Then
+            If IsNothing(scope) = True Then
                 call_status = "WMI-Zugriff Fehler (" & error_description & ")."
                 cEinstellungen.status_show(Me, call_status, True)
                 Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
-            my_mos = New ManagementObjectSearcher(ManagementScope.Path.ToString, "select * from Win32_OperatingSystem")
-            ManagementObjectCollection = my_mos.Get()
+            my_mos = New ManagementObjectSearcher(scope.Path.ToString, "select * from Win32_OperatingSystem")
+            moCollection = my_mos.Get()
 
-            For Each ManagementObject In ManagementObjectCollection
-                my_string = ManagementObject.GetPropertyValue("caption")
+            For Each mo In moCollection
+                my_string = mo.GetPropertyValue("caption")
                 Try
                     ' ServicePackMajorVersion can be DBNull. The inner Try skips a failing object
                     ' without ending the loop.
-                    If IsDBNull(ManagementObject.GetPropertyValue("ServicePackMajorVersion")) = False Then
-                        my_string = my_string & " Service Pack " & ManagementObject.GetPropertyValue("ServicePackMajorVersion")
+                    If IsDBNull(mo.GetPropertyValue("ServicePackMajorVersion")) = False Then
+                        my_string = my_string & " Service Pack " & mo.GetPropertyValue("ServicePackMajorVersion")
                     End If
 
                     cEinstellungen.status_show(Me, "WMI-Zugriff OK." & vbCrLf & my_string, False)
@@ -291,12 +291,12 @@ Public Class Einstellungen_server
                 ' result small.
                 Dim my_time As String = MiscHelpers.date_to_wmidate(Today(), True)
 
-                my_mos = New ManagementObjectSearcher(ManagementScope.Path.ToString, "Select * from Win32_NTLogEvent Where logfile ='system' AND Timewritten > '" & my_time & "'")
-                ManagementObjectCollection = my_mos.Get()
+                my_mos = New ManagementObjectSearcher(scope.Path.ToString, "Select * from Win32_NTLogEvent Where logfile ='system' AND Timewritten > '" & my_time & "'")
+                moCollection = my_mos.Get()
 
                 ' retval is not used. Reading Count runs through the results, so a failed event
                 ' log query raises its error here, inside the inner Try.
-                Dim retval As Integer = ManagementObjectCollection.Count
+                Dim retval As Integer = moCollection.Count
 
                 Me.Cursor = Cursors.Default
                 cEinstellungen.status_show(Me, "WMI-Zugriff OK (Eventlog)." & vbCrLf & my_string, False)

@@ -269,7 +269,7 @@ Exit_:
 Exit_:
     End Sub
 
-    Private Sub Einstellungen_backup_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
+    Private Sub Einstellungen_server_laufwerke_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         Dim pen As New Pen(Color.DarkGray, 1)
         ' This draws a separator at y = 208, between the free-space field and the button row. The
         ' width of 900 is larger than the 627-pixel client area, so the line always spans the
@@ -370,7 +370,6 @@ Exit_:
             ' display text.
             f_Einstellungen_server_laufwerke_list = New Einstellungen_server_laufwerke_list
 
-            Dim toolTip1 As System.Windows.Forms.ToolTip = New System.Windows.Forms.ToolTip()
             With f_Einstellungen_server_laufwerke_list.Laufwerk_cbo
                 .DataSource = dt
                 .ValueMember = "Laufwerk"
@@ -399,7 +398,6 @@ Exit_:
         If Not unc_rb.Focused Then GoTo Exit_
 
         cEinstellungen.server_laufwerke_view()
-        GoTo Exit_
 
 Exit_:
     End Sub
@@ -409,7 +407,6 @@ Exit_:
         If Not laufwerk_rb.Focused Then GoTo Exit_
 
         cEinstellungen.server_laufwerke_view()
-        GoTo Exit_
 
 Exit_:
     End Sub

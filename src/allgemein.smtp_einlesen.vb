@@ -173,9 +173,9 @@ Partial Module allgemein
             ' The inner exception usually carries the socket or server reply, which is more useful
             ' than the outer SmtpException message.
             If Not IsNothing(ex.InnerException) Then
-                xmessage = ex.InnerException.Message.ToString
+                xmessage = ex.InnerException.Message
             ElseIf Not IsNothing(ex.Message) Then
-                xmessage = ex.Message.ToString
+                xmessage = ex.Message
             Else
                 xmessage = Err.Description
             End If
