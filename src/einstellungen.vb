@@ -152,7 +152,7 @@ Public Class einstellungen
     ''' 255, then clears the text and stops the timer. Example: pure red (255,0,0) needs 51 ticks,
     ''' about 765 ms at 15 ms per tick.
     ''' </summary>
-    Private Sub Timer_status_save_ausblenden_Tick(sender As Object, e As EventArgs) Handles Timer_status_ausblenden.Tick
+    Private Sub Timer_status_ausblenden_Tick(sender As Object, e As EventArgs) Handles Timer_status_ausblenden.Tick
         Try
             Timer_status_ausblenden.Interval = 15
             Dim rot As Integer = status.ForeColor.R
@@ -183,7 +183,7 @@ Public Class einstellungen
         End Try
     End Sub
 
-    Private Sub backups_datagridview_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles server_datagridview.CellContentClick
+    Private Sub server_datagridview_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles server_datagridview.CellContentClick
         Try
             Dim cEinstellungen As New Class_einstellungen
             Dim zeile As Integer
@@ -200,10 +200,7 @@ Public Class einstellungen
 
 
 
-    Private Sub backups_datagridview_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles server_datagridview.CellMouseEnter
-        Dim zeile As Integer = e.RowIndex
-        Dim spalte As Integer = e.ColumnIndex
-
+    Private Sub server_datagridview_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles server_datagridview.CellMouseEnter
         ' The hand cursor depends on the column name "bearbeiten". The other two grids check
         ' column index 0 instead. The row header (index -1) has no name and gets "".
         Dim spaltename As String = New Class_Allgemein().gridview_get_columname(Me.server_datagridview, e.ColumnIndex)
@@ -413,12 +410,7 @@ Public Class einstellungen
 
 
     Private Sub server_laufwerke_DataGridView_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles server_laufwerke_DataGridView.CellMouseEnter
-        Dim zeile As Integer = e.RowIndex
-        Dim spalte As Integer = e.ColumnIndex
-
-        Dim s As Integer = e.ColumnIndex
-
-        Select Case s
+        Select Case e.ColumnIndex
 
             ' Index 0 is the edit image column, which is the first column in the column list.
             Case 0
@@ -432,12 +424,7 @@ Public Class einstellungen
     End Sub
 
     Private Sub Eventlog_supress_DataGridView_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles Eventlog_supress_DataGridView.CellMouseEnter
-        Dim zeile As Integer = e.RowIndex
-        Dim spalte As Integer = e.ColumnIndex
-
-        Dim s As Integer = e.ColumnIndex
-
-        Select Case s
+        Select Case e.ColumnIndex
 
             Case 0
                 Me.Eventlog_supress_DataGridView.Cursor = Cursors.Hand

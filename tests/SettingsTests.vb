@@ -20,7 +20,7 @@ Public Class SettingsTests
                               ' raises CellMouseEnter with column -1 there (Mono's grid does not).
                               Try
                                   For Each column In {0, -1}
-                                      GetType(einstellungen).GetMethod("backups_datagridview_CellMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f_einstellungen, {.server_datagridview, New DataGridViewCellEventArgs(column, 0)})
+                                      GetType(einstellungen).GetMethod("server_datagridview_CellMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f_einstellungen, {.server_datagridview, New DataGridViewCellEventArgs(column, 0)})
                                       cursors &= .server_datagridview.Cursor.ToString() & " "
                                   Next
                               Catch ex As Exception
