@@ -36,31 +36,31 @@ Public Class Einstellungen_eventlog_suppress
         Dim feldname As String
         Dim feldinhalt As String
         Dim description As String
-        Dim cMe As Control
+        Dim ctl As Control
         ' Clears any message left from an earlier attempt.
         cEinstellungen.status_show(Me, "", False)
 
         Try
 
             feldname = "eventcode"
-            cMe = control_get_by_name(Me, feldname)
+            ctl = control_get_by_name(Me, feldname)
 
-            If IsNothing(cMe) Then
+            If IsNothing(ctl) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
                 cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
-                Dim eventcode As String = textbox_nz(cMe, "")
+                Dim eventcode As String = textbox_nz(ctl, "")
 
                 feldname = "Sourcename"
-                cMe = control_get_by_name(Me, feldname)
+                ctl = control_get_by_name(Me, feldname)
 
-                If IsNothing(cMe) Then
+                If IsNothing(ctl) Then
                     description = "Das Feld '" & feldname & "' wurde nicht gefunden."
                     cEinstellungen.status_show(Me, description, True)
                     Exit Sub
                 Else
-                    feldinhalt = textbox_nz(cMe, "")
+                    feldinhalt = textbox_nz(ctl, "")
                 End If
 
 
@@ -71,21 +71,21 @@ Public Class Einstellungen_eventlog_suppress
                     If Not (eventcode <> "" And InStr(";" & vAudit_AD_EventsIDs, ";" & eventcode & ";") > 0) Then
                         description = "Es wurde keine Source eingegeben."
                         cEinstellungen.status_show(Me, description, True)
-                        cMe.Focus()
+                        ctl.Focus()
                         Exit Sub
                     End If
                 End If
             End If
 
             feldname = "eventcode"
-            cMe = control_get_by_name(Me, feldname)
+            ctl = control_get_by_name(Me, feldname)
 
-            If IsNothing(cMe) Then
+            If IsNothing(ctl) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
                 cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
-                feldinhalt = textbox_nz(cMe, "")
+                feldinhalt = textbox_nz(ctl, "")
             End If
 
             If feldinhalt <> "" Then
@@ -93,7 +93,7 @@ Public Class Einstellungen_eventlog_suppress
                 If Not IsNumeric(feldinhalt) Then
                     description = "EventID ist nicht numerisch."
                     cEinstellungen.status_show(Me, description, True)
-                    cMe.Focus()
+                    ctl.Focus()
                     Exit Sub
                 End If
             End If
@@ -103,14 +103,14 @@ Public Class Einstellungen_eventlog_suppress
             Dim bis As String = ""
             description = ""
             feldname = "suppress_time"
-            cMe = control_get_by_name(Me, feldname)
+            ctl = control_get_by_name(Me, feldname)
 
-            If IsNothing(cMe) Then
+            If IsNothing(ctl) Then
                 description = "Das Feld '" & feldname & "' wurde nicht gefunden."
                 cEinstellungen.status_show(Me, description, True)
                 Exit Sub
             Else
-                feldinhalt = textbox_nz(cMe, "")
+                feldinhalt = textbox_nz(ctl, "")
             End If
 
             ' A blank time window is allowed and skips the check. If suppress_time_check fails,
@@ -118,7 +118,7 @@ Public Class Einstellungen_eventlog_suppress
             If Trim(feldinhalt) <> "" Then
                 If Not suppress_time_check(feldinhalt, von, bis, description) Then
                     cEinstellungen.status_show(Me, description, True)
-                    cMe.Focus()
+                    ctl.Focus()
                     Exit Sub
                 End If
             End If
