@@ -1,6 +1,6 @@
 Imports System.Xml.Linq
 
-''' <summary>Jobs 4 to 6: the server, drive and suppress rule dialogs of the settings window.</summary>
+''' <summary>The server, drive and suppress rule dialogs of the settings window.</summary>
 Public Class DialogTests
 
     Private Sub Prepare()

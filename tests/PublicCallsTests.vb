@@ -1,6 +1,6 @@
 Imports System.Xml.Linq
 
-''' <summary>Jobs 7 and 8: the debug form, and the public calls nothing in the program calls yet.</summary>
+''' <summary>The debug form, and the public calls that no other part of the program makes.</summary>
 Public Class PublicCallsTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job 3: the settings window, opened from the main window.</summary>
+''' <summary>The settings window, opened from the main window.</summary>
 Public Class SettingsTests
 
     Private Sub Prepare()

@@ -1,4 +1,4 @@
-''' <summary>Job 1: the start, with and without its database.</summary>
+''' <summary>The start, with and without its database.</summary>
 Public Class StartTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports netDumbster.smtp
 
-''' <summary>Job 2: the status run, from the main window's countdown to the report file and mail.</summary>
+''' <summary>The status run, from the main window's countdown to the report file and mail.</summary>
 Public Class StatusRunTests
     Implements IDisposable
 
