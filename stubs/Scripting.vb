@@ -39,7 +39,7 @@ Namespace Scripting
         End Function
 
         ' The file system that holds the folder: the mount point with the longest matching root.
-        Public Function GetDrive(xdrive As String) As DriveStand
+        Public Function GetDrive(xdrive As String) As Drive
             Dim folder As String = IO.Path.GetFullPath(LocalPath(xdrive)).TrimEnd("/"c) & "/"
             If Not IO.Directory.Exists(folder) Then Throw New IO.DirectoryNotFoundException("Das Laufwerk '" & xdrive & "' wurde nicht gefunden.")
             Dim best As IO.DriveInfo = Nothing
@@ -51,24 +51,24 @@ Namespace Scripting
                     bestRoot = root
                 End If
             Next
-            Return New DriveStand(best)
+            Return New Drive(best)
         End Function
     End Class
 
     ' The two figures of a Scripting.Drive that the program reads.
-    Public Class DriveStand
-        Private ReadOnly drive As IO.DriveInfo
+    Public Class Drive
+        Private ReadOnly info As IO.DriveInfo
         Friend Sub New(xdrive As IO.DriveInfo)
-            drive = xdrive
+            info = xdrive
         End Sub
         Public ReadOnly Property FreeSpace As Double
             Get
-                Return drive.AvailableFreeSpace
+                Return info.AvailableFreeSpace
             End Get
         End Property
         Public ReadOnly Property TotalSize As Double
             Get
-                Return drive.TotalSize
+                Return info.TotalSize
             End Get
         End Property
     End Class
