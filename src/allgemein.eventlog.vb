@@ -228,7 +228,7 @@ Partial Module allgemein
                 Dim queryCollection As ManagementObjectCollection = searcher.Get()
                 Dim ilen As Integer = queryCollection.Count()
                 Dim tmp_message As String = ""
-                Dim tmp_class As ServerStatus.Class_ServerStatus = New ServerStatus.Class_ServerStatus
+                Dim cServerStatus As New Class_ServerStatus
 
                 If ilen > 0 Then
 
@@ -262,7 +262,7 @@ Partial Module allgemein
                             ' Only audit failures are parsed. Here CR and tab are cleaned only for
                             ' parsing, and the stored message keeps them.
                             If dbrow.Item("EventType") = 5 Then
-                                tmp_message = tmp_class.replace_cr_tab(tmp_message)
+                                tmp_message = cServerStatus.replace_cr_tab(tmp_message)
                                 Dim tmp_val As String = ""
                                 Dim tmp_eventcode As Integer = dbrow.Item("eventcode")
                                 ' Each field is parsed in its own Try, so one failing extractor

@@ -358,37 +358,37 @@ Partial Module allgemein
     ''' </summary>
     Public Function einlesen_eventlog_security_type(ByVal xmessage As String, ByVal xeventcode As Integer) As String
 
-        Dim check_message As String
-        check_message = xmessage
-        Dim check_prefix As String
-        check_prefix = "Anmeldetyp:"
-        Dim check_ret As String
-        check_ret = ""
-        Dim check_idx As Integer
-        check_idx = 0
+        Dim Message As String
+        Message = xmessage
+        Dim Suchstring As String
+        Suchstring = "Anmeldetyp:"
+        Dim Anmeldetyp As String
+        Anmeldetyp = ""
+        Dim Suchposition As Integer
+        Suchposition = 0
 
         Try
 
             Select Case xeventcode
 
                 Case Else
-                    check_prefix = "Anmeldetyp:"
+                    Suchstring = "Anmeldetyp:"
             End Select
 
 
-            check_idx = InStr(check_message, check_prefix)
-            If check_idx > 0 Then
+            Suchposition = InStr(Message, Suchstring)
+            If Suchposition > 0 Then
                 ' Mid is 1-based, so this starts at the first character after the colon.
-                check_message = Mid(check_message, check_idx + Len(check_prefix))
-                check_idx = InStr(check_message, " ")
+                Message = Mid(Message, Suchposition + Len(Suchstring))
+                Suchposition = InStr(Message, " ")
 
-                If check_idx > 0 Then
+                If Suchposition > 0 Then
 
-                    check_ret = Trim(Left(check_message, check_idx))
+                    Anmeldetyp = Trim(Left(Message, Suchposition))
                 End If
             End If
 
-            einlesen_eventlog_security_type = check_ret
+            einlesen_eventlog_security_type = Anmeldetyp
 
         Catch ex As Exception
             einlesen_eventlog_security_type = ""
@@ -401,42 +401,42 @@ Partial Module allgemein
     ''' Missing prefix or an error gives "".
     ''' </summary>
     Public Function einlesen_eventlog_security_errorcode(ByVal xmessage As String, ByVal xeventcode As Integer) As String
-        Dim check_message As String
-        check_message = xmessage
-        Dim check_prefix As String
-        check_prefix = "Fehlercode:"
-        Dim check_ret As String
-        check_ret = ""
-        Dim check_idx As Integer
-        check_idx = 0
+        Dim Message As String
+        Message = xmessage
+        Dim Suchstring As String
+        Suchstring = "Fehlercode:"
+        Dim Fehlercode As String
+        Fehlercode = ""
+        Dim Suchposition As Integer
+        Suchposition = 0
 
         Try
 
             Select Case xeventcode
                 Case 4625
-                    check_prefix = "Status:"
+                    Suchstring = "Status:"
                 Case Else
-                    check_prefix = "Fehlercode:"
+                    Suchstring = "Fehlercode:"
             End Select
 
 
-            check_idx = InStr(check_message, check_prefix)
-            If check_idx > 0 Then
-                check_message = Mid(check_message, check_idx + Len(check_prefix))
-                check_idx = InStr(check_message, " ")
+            Suchposition = InStr(Message, Suchstring)
+            If Suchposition > 0 Then
+                Message = Mid(Message, Suchposition + Len(Suchstring))
+                Suchposition = InStr(Message, " ")
 
                 ' Unlike einlesen_eventlog_security_type, a value at the very end of the message
                 ' is still returned, by taking the whole remainder.
-                If check_idx > 0 Then
+                If Suchposition > 0 Then
 
                     ' Left keeps the found space, and Trim removes it again.
-                    check_ret = Trim(Left(check_message, check_idx))
+                    Fehlercode = Trim(Left(Message, Suchposition))
                 Else
-                    check_ret = Trim(check_message)
+                    Fehlercode = Trim(Message)
                 End If
             End If
 
-            einlesen_eventlog_security_errorcode = check_ret
+            einlesen_eventlog_security_errorcode = Fehlercode
 
         Catch ex As Exception
             einlesen_eventlog_security_errorcode = ""

@@ -15,131 +15,126 @@ Partial Module allgemein
     ''' one.
     ''' </summary>
     Public Function einlesen_eventlog_security_computername(xmessage As String, xeventcode As Integer, xpc As String) As String
-        Dim w_result As String
-        Dim ymessage As String
-        Dim y_suchen As String
-        Dim x_wert As String
-        Dim zähler As Integer
+        Dim Message As String
+        Dim Suchstring As String
+        Dim Computername As String
+        Dim Suchposition As Integer
 
         Try
 
-            w_result = ""
-            ymessage = xmessage
-            y_suchen = "Kontoname:"
-            x_wert = ""
-            zähler = 0
+            Message = xmessage
+            Suchstring = "Kontoname:"
+            Computername = ""
+            Suchposition = 0
 
             If xeventcode = 2 Then
-                y_suchen = "connection from"
+                Suchstring = "connection from"
                 Try
-                    zähler = InStr(ymessage, y_suchen)
-                    If zähler > 0 Then
-                        ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                        zähler = InStr(ymessage, ":")
-                        If zähler > 0 Then
-                            x_wert = Trim(Left(ymessage, zähler - 1))
+                    Suchposition = InStr(Message, Suchstring)
+                    If Suchposition > 0 Then
+                        Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                        Suchposition = InStr(Message, ":")
+                        If Suchposition > 0 Then
+                            Computername = Trim(Left(Message, Suchposition - 1))
                         End If
                     End If
-                    If x_wert <> "" Then
-                        w_result = x_wert
-                        Return w_result
+                    If Computername <> "" Then
+                        Return Computername
                     End If
                 Catch ex As Exception
-                    x_wert = ""
+                    Computername = ""
                 End Try
             End If
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-            ymessage = xmessage
+            Message = xmessage
             If xeventcode = 6273 Then
-                y_suchen = "Clientanzeigenname:"
+                Suchstring = "Clientanzeigenname:"
                 Try
-                    zähler = InStr(ymessage, y_suchen)
-                    If zähler > 0 Then
-                        ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
+                    Suchposition = InStr(Message, Suchstring)
+                    If Suchposition > 0 Then
+                        Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
                         ' Everything up to the next colon, without the next field's label, the
                         ' last word before that colon, is returned, trimmed.
-                        zähler = InStr(ymessage, ":")
-                        If zähler > 0 Then
-                            x_wert = Trim(Left(ymessage, zähler - 1))
-                            If InStrRev(x_wert, " ") > 0 Then x_wert = Trim(Left(x_wert, InStrRev(x_wert, " ")))
+                        Suchposition = InStr(Message, ":")
+                        If Suchposition > 0 Then
+                            Computername = Trim(Left(Message, Suchposition - 1))
+                            If InStrRev(Computername, " ") > 0 Then Computername = Trim(Left(Computername, InStrRev(Computername, " ")))
                         End If
                     End If
-                    If x_wert <> "" Then
-                        w_result = x_wert
-                        Return w_result
+                    If Computername <> "" Then
+                        Return Computername
                     End If
 
                 Catch ex As Exception
-                    x_wert = ""
+                    Computername = ""
                 End Try
             End If
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-            y_suchen = "Clientadresse:"
-            ymessage = xmessage
+            Suchstring = "Clientadresse:"
+            Message = xmessage
             Select Case xeventcode
                 Case 4768, 4769
                     Try
-                        zähler = InStr(ymessage, y_suchen)
-                        If zähler > 0 Then
-                            ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                            zähler = InStr(ymessage, " ")
-                            If zähler > 0 Then
-                                ' Left keeps the space at zähler, which Trim then removes.
-                                x_wert = Trim(Left(ymessage, zähler))
+                        Suchposition = InStr(Message, Suchstring)
+                        If Suchposition > 0 Then
+                            Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                            Suchposition = InStr(Message, " ")
+                            If Suchposition > 0 Then
+                                ' Left keeps the space at Suchposition, which Trim then removes.
+                                Computername = Trim(Left(Message, Suchposition))
                             End If
                         End If
 
-                        If Trim(x_wert) = "-" Then x_wert = ""
-                        If x_wert <> "" Then
-                            x_wert = x_wert & "->" & xpc
-                            w_result = x_wert
-                            Return w_result
+                        If Trim(Computername) = "-" Then Computername = ""
+                        If Computername <> "" Then
+                            Computername = Computername & "->" & xpc
+                            Return Computername
                         End If
 
                     Catch ex As Exception
-                        x_wert = ""
+                        Computername = ""
                     End Try
 
             End Select
 
-            y_suchen = "Arbeitsstationsname:"
-            ymessage = xmessage
+            Suchstring = "Arbeitsstationsname:"
+            Message = xmessage
             Try
                 Select Case xeventcode
                     Case 4625
                         ' For 4625 the last occurrence of the label is used, not the first.
-                        zähler = InStrRev(ymessage, y_suchen)
+                        Suchposition = InStrRev(Message, Suchstring)
                     Case Else
-                        zähler = InStr(ymessage, y_suchen)
+                        Suchposition = InStr(Message, Suchstring)
                 End Select
-                If zähler > 0 Then
-                    ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
+                If Suchposition > 0 Then
+                    Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
                     ' The value ends at the first space after the label. If no space follows it,
                     ' nothing is taken.
-                    zähler = InStr(ymessage, " ")
-                    If zähler > 0 Then
-                        x_wert = Trim(Left(ymessage, zähler))
-                        If Trim(x_wert) = "-" Then x_wert = ""
+                    Suchposition = InStr(Message, " ")
+                    If Suchposition > 0 Then
+                        Computername = Trim(Left(Message, Suchposition))
+                        If Trim(Computername) = "-" Then Computername = ""
                     End If
 
-                    If x_wert <> "" Then
+                    If Computername <> "" Then
                         If xeventcode = 4625 Then
-                            Dim xk_name As String
-                            y_suchen = "Quellnetzwerkadresse:"
-                            ymessage = xmessage
-                            zähler = InStr(ymessage, y_suchen)
-                            If zähler > 0 Then
-                                ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                                zähler = InStr(ymessage, " ")
-                                If zähler > 0 Then
-                                    xk_name = Trim(Left(ymessage, zähler))
-                                    If Trim(xk_name) = "-" Then xk_name = ""
+                            Dim Netzwerkadresse As String
+                            Suchstring = "Quellnetzwerkadresse:"
+                            Message = xmessage
+                            Suchposition = InStr(Message, Suchstring)
+                            If Suchposition > 0 Then
+                                Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                                Suchposition = InStr(Message, " ")
+                                If Suchposition > 0 Then
+                                    Netzwerkadresse = Trim(Left(Message, Suchposition))
+                                    If Trim(Netzwerkadresse) = "-" Then Netzwerkadresse = ""
 
-                                    If xk_name <> "" Then
-                                        x_wert = x_wert & " (" & xk_name & ")"
+                                    If Netzwerkadresse <> "" Then
+                                        Computername = Computername & " (" & Netzwerkadresse & ")"
                                     End If
                                 End If
                             End If
@@ -147,118 +142,112 @@ Partial Module allgemein
 
                     End If
                 End If
-                If Trim(x_wert) = "-" Then x_wert = ""
-                If x_wert <> "" Then
-                    w_result = x_wert
-                    Return w_result
+                If Trim(Computername) = "-" Then Computername = ""
+                If Computername <> "" Then
+                    Return Computername
                 End If
 
             Catch ex As Exception
-                x_wert = ""
+                Computername = ""
             End Try
 
 
             ' "Arbeitsstationsname:" does not contain "Arbeitsstation:", so this is a separate
             ' label. It is tried only after the name lookup found nothing.
-            y_suchen = "Arbeitsstation:"
-            ymessage = xmessage
+            Suchstring = "Arbeitsstation:"
+            Message = xmessage
             Try
                 Select Case xeventcode
                     Case 4625
-                        zähler = InStrRev(ymessage, y_suchen)
-                        If zähler > 0 Then
-                            ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                            zähler = InStr(ymessage, " ")
-                            If zähler > 0 Then
-                                x_wert = Trim(Left(ymessage, zähler))
+                        Suchposition = InStrRev(Message, Suchstring)
+                        If Suchposition > 0 Then
+                            Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                            Suchposition = InStr(Message, " ")
+                            If Suchposition > 0 Then
+                                Computername = Trim(Left(Message, Suchposition))
                             End If
                         End If
-                        If Trim(x_wert) = "-" Then x_wert = ""
-                        If x_wert <> "" Then
-                            w_result = x_wert
-                            Return w_result
+                        If Trim(Computername) = "-" Then Computername = ""
+                        If Computername <> "" Then
+                            Return Computername
                         End If
 
                     Case Else
-                        zähler = InStr(ymessage, y_suchen)
-                        If zähler > 0 Then
-                            ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                            zähler = InStr(ymessage, " ")
-                            If zähler > 0 Then
-                                x_wert = Trim(Left(ymessage, zähler))
+                        Suchposition = InStr(Message, Suchstring)
+                        If Suchposition > 0 Then
+                            Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                            Suchposition = InStr(Message, " ")
+                            If Suchposition > 0 Then
+                                Computername = Trim(Left(Message, Suchposition))
                             End If
                         End If
 
-                        If Trim(x_wert) = "-" Then x_wert = ""
-                        If x_wert <> "" Then
-                            w_result = x_wert
-                            Return w_result
+                        If Trim(Computername) = "-" Then Computername = ""
+                        If Computername <> "" Then
+                            Return Computername
                         End If
 
                 End Select
 
             Catch ex As Exception
-                x_wert = ""
+                Computername = ""
             End Try
 
 
-            y_suchen = "Kontoname:"
-            ymessage = xmessage
+            Suchstring = "Kontoname:"
+            Message = xmessage
             Try
                 Select Case xeventcode
                     Case 5061, 4673
                         ' For 5061 and 4673 the domain label is read instead of the account name.
-                        y_suchen = "Kontodomäne:"
-                        zähler = InStr(ymessage, y_suchen)
+                        Suchstring = "Kontodomäne:"
+                        Suchposition = InStr(Message, Suchstring)
 
                     Case 4674
                         ' 4674 ignores the message and parses a built string, so the result is the
                         ' first word of xpc. The trailing " tmp" supplies the space the cut needs.
                         ' Example: xpc "SRV1" gives "SRV1". An empty xpc leaves only "tmp", which
                         ' has no space, so this lookup finds nothing.
-                        ymessage = " Kontoname: " & xpc & " tmp"
-                        zähler = InStr(ymessage, y_suchen)
+                        Message = " Kontoname: " & xpc & " tmp"
+                        Suchposition = InStr(Message, Suchstring)
 
                     Case 4625
-                        zähler = InStrRev(ymessage, y_suchen)
+                        Suchposition = InStrRev(Message, Suchstring)
 
                     Case Else
-                        zähler = InStr(ymessage, y_suchen)
+                        Suchposition = InStr(Message, Suchstring)
                 End Select
 
-                If zähler > 0 Then
-                    ymessage = Trim(Mid(ymessage, zähler + Len(y_suchen)))
-                    zähler = InStr(ymessage, " ")
-                    If zähler > 0 Then
-                        x_wert = Trim(Left(ymessage, zähler))
+                If Suchposition > 0 Then
+                    Message = Trim(Mid(Message, Suchposition + Len(Suchstring)))
+                    Suchposition = InStr(Message, " ")
+                    If Suchposition > 0 Then
+                        Computername = Trim(Left(Message, Suchposition))
                     End If
                 End If
 
                 ' When the account name is blank, the next label becomes the first word after it,
                 ' so that label is dropped rather than returned.
-                If Trim(x_wert) = "Kontodomäne:" Then x_wert = ""
-                If Trim(x_wert) = "-" Then x_wert = ""
-                If x_wert <> "" Then
-                    w_result = x_wert
-                    Return w_result
+                If Trim(Computername) = "Kontodomäne:" Then Computername = ""
+                If Trim(Computername) = "-" Then Computername = ""
+                If Computername <> "" Then
+                    Return Computername
                 End If
 
             Catch ex As Exception
-                x_wert = ""
+                Computername = ""
             End Try
 
 
             '##################################
 
-            x_wert = "none"
+            Computername = "none"
             ' When nothing is found, 4625 still reports xpc as "none->" & xpc. All other events
             ' return "none".
             If xeventcode = 4625 Then
-                x_wert = "none->" & xpc
+                Computername = "none->" & xpc
             End If
-            w_result = x_wert
-
-            Return w_result
+            Return Computername
 
         Catch ex As Exception
             ' After a logged error the function ends without a Return, so it returns Nothing, not
