@@ -31,12 +31,12 @@ Partial Module allgemein
                     Dim strValue As String = ""
                     Dim strKeyPath As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion"
                     Dim strValueName As String = "DisplayVersion"
-                    objReg.GetStringValue(&H80000002, strKeyPath, strValueName, strValue)
+                    objReg.GetStringValue(RegistryHive.LocalMachine, strKeyPath, strValueName, strValue)
                     If Trim(strValue) = "" Then
                         strValue = ""
                         strKeyPath = "SOFTWARE\Microsoft\Windows NT\CurrentVersion"
                         strValueName = "ReleaseId"
-                        objReg.GetStringValue(&H80000002, strKeyPath, strValueName, strValue)
+                        objReg.GetStringValue(RegistryHive.LocalMachine, strKeyPath, strValueName, strValue)
                     End If
                     betriebssystem_ver = strValue
                 Catch ex As Exception
@@ -106,19 +106,19 @@ Partial Module allgemein
 
                         ' Roles 4 and 5 both map to "DC". Any value outside 0-5 leaves the column
                         ' unchanged.
-                        Dim z = item.GetPropertyValue("DomainRole")
+                        Dim role = item.GetPropertyValue("DomainRole")
 
-                        If z = 0 Then
+                        If role = 0 Then
                             dr.Item("DomainRole") = "Workstation (Workgroup)"
-                        ElseIf z = 1 Then
+                        ElseIf role = 1 Then
                             dr.Item("DomainRole") = "Workstation (Domain '" & domain & "')"
-                        ElseIf z = 2 Then
+                        ElseIf role = 2 Then
                             dr.Item("DomainRole") = "Server (Workgroup)"
-                        ElseIf z = 3 Then
+                        ElseIf role = 3 Then
                             dr.Item("DomainRole") = "Member Server (Domain '" & domain & "')"
-                        ElseIf z = 4 Then
+                        ElseIf role = 4 Then
                             dr.Item("DomainRole") = "DC (Domain '" & domain & "')"
-                        ElseIf z = 5 Then
+                        ElseIf role = 5 Then
                             dr.Item("DomainRole") = "DC (Domain '" & domain & "')"
 
                         End If
