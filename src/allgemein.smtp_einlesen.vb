@@ -82,12 +82,12 @@ Partial Module allgemein
                     ' the loop skips. Example: "a;b" becomes "a;b;", giving {"a","b",""}, and only
                     ' a and b are added.
                     If Right(xcc, 1) <> ";" Then xcc = xcc & ";"
-                    Dim XX() As String
+                    Dim xcc_teil() As String
 
-                    XX = Split(xcc, ";")
+                    xcc_teil = Split(xcc, ";")
 
-                    For x = 0 To UBound(XX) - 1
-                        Mail1.CC.Add(Trim(XX(x)))
+                    For x = 0 To UBound(xcc_teil) - 1
+                        Mail1.CC.Add(Trim(xcc_teil(x)))
                     Next
                 End If
             End If
